@@ -171,10 +171,12 @@ Partial Public Class Form1
                 ' Err, so an earlier iteration's error does not carry over.
                 On Error Resume Next
                 items = Directory.GetDirectories(subFolders(n) & "\房产信息")
+                Array.Sort(items, StringComparer.Ordinal)
                 lastItem = items.GetUpperBound(0)
             ElseIf CmbExcel.SelectedIndex = 1 Then
                 On Error Resume Next
                 items = Directory.GetFiles(subFolders(n) & "\" & TTotal.Text)
+                Array.Sort(items, StringComparer.Ordinal)
                 lastItem = items.GetUpperBound(0)
             ElseIf CmbExcel.SelectedIndex = 2 Then
             End If

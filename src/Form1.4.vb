@@ -50,7 +50,7 @@ Partial Public Class Form1
         ' The output root is named after the last segment of LIn plus "_Pdf". For example, LIn
         ' "D:\Data\Town01" with LOut "E:\Out" gives "E:\Out\Town01_Pdf". If LIn has no backslash,
         ' the whole text is used.
-        QjIndex = InStrRev(LIn.Text, "\")
+        QjIndex = InStrRev(LIn.Text, IO.Path.DirectorySeparatorChar)
         qjtmp = LOut.Text & "\" & Mid(LIn.Text, QjIndex + 1) & "_Pdf"
         IO.Directory.CreateDirectory(qjtmp)
         Bh2 = IO.Directory.GetDirectories(folder)
@@ -74,6 +74,7 @@ Partial Public Class Form1
             If ShutMe Then Return sy
             Dim SfDirValid As Boolean
             Dim DbFolder() As String = System.IO.Directory.GetDirectories(Bh2(bhIndex))
+            Array.Sort(DbFolder, StringComparer.Ordinal)
             QjIndex = DbFolder.GetUpperBound(0)
             ' Subfolder positions are fixed by index. Standard mode needs exactly 12 subfolders
             ' (upper bound 11) and ChMode2 needs exactly 15 (upper bound 14). Every DbFolder(n)
@@ -409,7 +410,7 @@ SavedocTop:
                     ' trailing backslash. The image is picked by exact name: QjName.jpg first,
                     ' then QjName.jpeg. DbFolder(11) must contain at least one file, or Tmp41(0)
                     ' is out of range.
-                    QjIndex = InStrRev(Tmp41(0), "\")
+                    QjIndex = InStrRev(Tmp41(0), IO.Path.DirectorySeparatorChar)
                     Dim Path0 As String = Strings.Left(Tmp41(0), QjIndex)
                     Dim Tmpr As String = ""
                     Tmpr = Dir(Path0 & QjName & ".jpg")
@@ -446,7 +447,7 @@ SavedocTop:
                         codex += 1
                     End If
 
-                    QjIndex = InStrRev(bh2img(0), "\")
+                    QjIndex = InStrRev(bh2img(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(bh2img(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then
@@ -474,7 +475,7 @@ SavedocTop:
                         codex = codex + 1
                     End If
 
-                    QjIndex = InStrRev(Tmp(0), "\")
+                    QjIndex = InStrRev(Tmp(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(Tmp(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".jpg")
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
@@ -619,7 +620,7 @@ Change2_1:
                     Me.Text = Me.Tag & "：4/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
                     fBdj = bh5.GetUpperBound(0)
-                    QjIndex = InStrRev(bh5(0), "\")
+                    QjIndex = InStrRev(bh5(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(bh5(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then
@@ -701,7 +702,7 @@ SavebdcdjtopA:
 
                     DocComRead = ""
 
-                    QjIndex = InStrRev(Bh10(0), "\")
+                    QjIndex = InStrRev(Bh10(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(Bh10(0), QjIndex)
                     Me.Text = Me.Tag & "：6/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
@@ -727,7 +728,7 @@ SavejzdbA:
 
                     Me.Text = Me.Tag & "：7/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(Bh7(0), "\")
+                    QjIndex = InStrRev(Bh7(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(Bh7(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".jpg")
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
@@ -775,7 +776,7 @@ SavejzdbAth:
 
                     Me.Text = Me.Tag & "：8/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(Bh1Pdf(0), "\")
+                    QjIndex = InStrRev(Bh1Pdf(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(Bh1Pdf(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then
@@ -797,7 +798,7 @@ LoopSplds:
 
                     Me.Text = Me.Tag & "：9/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(Tmpbh3(0), "\")
+                    QjIndex = InStrRev(Tmpbh3(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(Tmpbh3(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".jpg")
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
@@ -846,7 +847,7 @@ SavejzdbAend:
 
                     Me.Text = Me.Tag & "：10/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(tmpcq(0), "\")
+                    QjIndex = InStrRev(tmpcq(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(tmpcq(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".jpg")
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
@@ -893,7 +894,7 @@ SavejzdbAq:
                         FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_ZJWJ(空白).pdf")
                     End If
 
-                    QjIndex = InStrRev(BdcZT(0), "\")
+                    QjIndex = InStrRev(BdcZT(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(BdcZT(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then
@@ -915,7 +916,7 @@ LoopBdct:
 
                     Me.Text = Me.Tag & "：12/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(BdcZT_zd(0), "\")
+                    QjIndex = InStrRev(BdcZT_zd(0), IO.Path.DirectorySeparatorChar)
                     Path0 = Strings.Left(BdcZT_zd(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then

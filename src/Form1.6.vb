@@ -61,18 +61,18 @@ Partial Public Class Form1
         End If
         For disitem = 0 To upper
             If ChMul.Checked = False Then
-                j = InStrRev(LIn.Text, "\")
+                j = InStrRev(LIn.Text, Path.DirectorySeparatorChar)
                 ' "D:\Survey\VillageA" with LOut "E:\Out" gives "E:\Out\VillageA_Pdfs".
                 px = LOut.Text & "\" & Mid(LIn.Text, j + 1) & "_Pdfs"
                 If ChInSite.Checked = False Then Directory.CreateDirectory(px)
                 ss = Directory.GetDirectories(folder)
                 j2 = ss.GetUpperBound(0)
             Else
-                j = InStrRev(LIn.Text, "\")
+                j = InStrRev(LIn.Text, Path.DirectorySeparatorChar)
                 px = LOut.Text & "\" & Mid(LIn.Text, j + 1)
                 ss = Directory.GetDirectories(folders(disitem))
                 j2 = ss.GetUpperBound(0)
-                j = InStrRev(folders(disitem), "\")
+                j = InStrRev(folders(disitem), Path.DirectorySeparatorChar)
                 ' Batch mode nests per group, e.g. "E:\Out\VillageA\Group1_Pdfs".
                 px = px & "\" & Mid(folders(disitem), j + 1) & "_Pdfs"
                 If ChInSite.Checked = False Then Directory.CreateDirectory(px)
@@ -101,7 +101,7 @@ getNext:
                 Dim sPath As String
                 sPath = ss(i) & "\" & TName.Text
                 px2 = px
-                j = InStrRev(ss(i), "\")
+                j = InStrRev(ss(i), Path.DirectorySeparatorChar)
                 ' Mid from j keeps the backslash. "D:\In\0001" gives px & "\0001.pdf".
                 px2 = px & Mid(ss(i), j) & ".pdf"
                 ' In-site mode saves beside the workbook, named after TFile without extension.
@@ -115,18 +115,18 @@ getNext:
                 End If
                 If flagExit = False Then
                     If Dir(sPath, FileAttribute.Directory) = "" Then
-                        j = InStrRev(ss(i), "\")
+                        j = InStrRev(ss(i), Path.DirectorySeparatorChar)
                         Dim lastName As String
                         lastName = Mid(ss(i), j + 1)
                         ss = Directory.GetDirectories(ss(i))
                         j2 = ss.GetUpperBound(0)
                         i = 0
                         sPath = ss(i) & "\" & TName.Text
-                        j = InStrRev(LIn.Text, "\")
+                        j = InStrRev(LIn.Text, Path.DirectorySeparatorChar)
                         px = LOut.Text & "\" & Mid(LIn.Text, j + 1)
                         px = px & "\" & lastName & "_Pdfs"
                         If ChInSite.Checked = False Then Directory.CreateDirectory(px)
-                        j = InStrRev(ss(i), "\")
+                        j = InStrRev(ss(i), Path.DirectorySeparatorChar)
                         px2 = px & Mid(ss(i), j) & ".pdf"
                         If ChInSite.Checked = True Then
                             Dim op As Integer

@@ -304,7 +304,7 @@ L0:
         Dim ss As Long, s As Date
         Dim DT As Date
         ss = DateDiff(DateInterval.Second, StDate, Now)
-        s = DateAdd(DateInterval.Second, ss, "00:00:00")
+        s = DateAdd(DateInterval.Second, ss, CDate("00:00:00"))
         LT.Text = s
     End Sub
 
@@ -347,7 +347,7 @@ L0:
         End If
         CmbMode.SelectedIndex = 0
         Dim t As Integer
-        t = InStrRev(Application.ExecutablePath, "\")
+        t = InStrRev(Application.ExecutablePath, Path.DirectorySeparatorChar)
         AppPath = Microsoft.VisualBasic.Left(Application.ExecutablePath, t - 1)
         Dim io As Boolean
         io = mDownloadFile("http://updates.example/downs/" & AppTitle & ".txt", AppPath & "\Info.txt")
