@@ -13,8 +13,12 @@ Friend Class Dialogs
         Clock.Start()
     End Sub
 
+    ''' <summary>The texts a window shows; Mono's message box keeps its message in a field of its own.</summary>
     Private Shared Function Texts(ByVal control As Control) As String
         Dim result As String = control.Text
+        For Each field As Reflection.FieldInfo In control.GetType().GetFields(Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly)
+            If field.FieldType Is GetType(String) Then result &= " " & CStr(field.GetValue(control))
+        Next
         For Each child As Control In control.Controls
             result &= " " & Texts(child)
         Next
@@ -50,3 +54,27 @@ Friend Class Dialogs
         Clock.Stop()
     End Sub
 End Class
+
+Friend Module Forms
+
+    ''' <summary>A shown Form1, so that Form1_Load has run.</summary>
+    Friend Function Open() As ElvoVel.Form1
+        Dim form As New ElvoVel.Form1()
+        form.Show()
+        Application.DoEvents()
+        Return form
+    End Function
+
+    ''' <summary>Closes the form, answering its close question with OK.</summary>
+    Friend Sub Shut(ByVal form As ElvoVel.Form1)
+        Using answers As New Dialogs("OK")
+            form.Close()
+            Application.DoEvents()
+        End Using
+    End Sub
+
+    ''' <summary>Raises a control's DoubleClick as a user's double-click does.</summary>
+    Friend Sub DoubleClick(ByVal control As Control)
+        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
+    End Sub
+End Module

@@ -6,6 +6,9 @@ Imports NUnit.Framework.Internal
 
 Module Program
 
+    ' NUnit redirects Console while a test runs, so results go to the console as it was at the start.
+    Private ReadOnly Results As TextWriter = Console.Out
+
     Private Class Listener
         Implements ITestListener
 
@@ -14,12 +17,12 @@ Module Program
 
         Public Sub TestFinished(ByVal result As ITestResult) Implements ITestListener.TestFinished
             If result.Test.IsSuite Then Return
-            Console.WriteLine(result.ResultState.Status.ToString().ToUpper() & " " & result.Test.FullName)
-            If result.ResultState.Status = TestStatus.Failed Then Console.WriteLine(result.Message & vbLf & result.StackTrace)
+            Results.WriteLine(result.ResultState.Status.ToString().ToUpper() & " " & result.Test.FullName)
+            If result.ResultState.Status = TestStatus.Failed Then Results.WriteLine(result.Message & vbLf & result.StackTrace)
         End Sub
 
         Public Sub TestOutput(ByVal output As TestOutput) Implements ITestListener.TestOutput
-            Console.Write(output.Text)
+            Results.Write(output.Text)
         End Sub
 
         Public Sub SendMessage(ByVal message As TestMessage) Implements ITestListener.SendMessage
