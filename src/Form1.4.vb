@@ -620,7 +620,7 @@ Change2_1:
                     Me.Text = Me.Tag & "：4/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
                     fBdj = bh5.GetUpperBound(0)
-                    QjIndex = InStrRev(bh5(0), IO.Path.DirectorySeparatorChar)
+                    QjIndex = InStrRev(bh5(0), "\")
                     Path0 = Strings.Left(bh5(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then
@@ -702,7 +702,7 @@ SavebdcdjtopA:
 
                     DocComRead = ""
 
-                    QjIndex = InStrRev(Bh10(0), IO.Path.DirectorySeparatorChar)
+                    QjIndex = InStrRev(Bh10(0), "\")
                     Path0 = Strings.Left(Bh10(0), QjIndex)
                     Me.Text = Me.Tag & "：6/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
@@ -728,7 +728,7 @@ SavejzdbA:
 
                     Me.Text = Me.Tag & "：7/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(Bh7(0), IO.Path.DirectorySeparatorChar)
+                    QjIndex = InStrRev(Bh7(0), "\")
                     Path0 = Strings.Left(Bh7(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".jpg")
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
@@ -776,7 +776,7 @@ SavejzdbAth:
 
                     Me.Text = Me.Tag & "：8/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(Bh1Pdf(0), IO.Path.DirectorySeparatorChar)
+                    QjIndex = InStrRev(Bh1Pdf(0), "\")
                     Path0 = Strings.Left(Bh1Pdf(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then
@@ -798,7 +798,7 @@ LoopSplds:
 
                     Me.Text = Me.Tag & "：9/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(Tmpbh3(0), IO.Path.DirectorySeparatorChar)
+                    QjIndex = InStrRev(Tmpbh3(0), "\")
                     Path0 = Strings.Left(Tmpbh3(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".jpg")
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
@@ -847,7 +847,7 @@ SavejzdbAend:
 
                     Me.Text = Me.Tag & "：10/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(tmpcq(0), IO.Path.DirectorySeparatorChar)
+                    QjIndex = InStrRev(tmpcq(0), "\")
                     Path0 = Strings.Left(tmpcq(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".jpg")
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
@@ -894,7 +894,7 @@ SavejzdbAq:
                         FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_ZJWJ(空白).pdf")
                     End If
 
-                    QjIndex = InStrRev(BdcZT(0), IO.Path.DirectorySeparatorChar)
+                    QjIndex = InStrRev(BdcZT(0), "\")
                     Path0 = Strings.Left(BdcZT(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then
@@ -916,7 +916,7 @@ LoopBdct:
 
                     Me.Text = Me.Tag & "：12/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-                    QjIndex = InStrRev(BdcZT_zd(0), IO.Path.DirectorySeparatorChar)
+                    QjIndex = InStrRev(BdcZT_zd(0), "\")
                     Path0 = Strings.Left(BdcZT_zd(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then

@@ -1,6 +1,8 @@
 ' Makes the input folders and files that the tests run the program on.
 Imports NPOI.HSSF.UserModel
 Imports NPOI.SS.UserModel
+Imports NPOI.XWPF.UserModel
+Imports UglyToad.PdfPig
 
 Friend Module TestData
 
@@ -29,6 +31,61 @@ Friend Module TestData
             book.Write(stream)
         End Using
     End Sub
+
+    ''' <summary>A .docx: pages split by a page break; in a page, lines starting with "|" are table rows with "|" between cells.</summary>
+    Friend Sub MakeDocx(ByVal file As String, ByVal ParamArray pages() As String)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Dim docx As New XWPFDocument()
+        For p As Integer = 0 To pages.Length - 1
+            Dim lines() As String = pages(p).Split(ChrW(10))
+            For l As Integer = 0 To lines.Length - 1
+                If lines(l).StartsWith("|") Then
+                    Dim cells() As String = lines(l).Trim("|"c).Split("|"c)
+                    Dim table As XWPFTable = docx.CreateTable(1, cells.Length)
+                    For c As Integer = 0 To cells.Length - 1
+                        table.GetRow(0).GetCell(c).SetText(cells(c))
+                    Next
+                Else
+                    Dim run As XWPFRun = docx.CreateParagraph().CreateRun()
+                    If p > 0 AndAlso l = 0 Then run.AddBreak(BreakType.PAGE)
+                    run.SetText(lines(l))
+                End If
+            Next
+        Next
+        Using stream As New FileStream(file, FileMode.Create)
+            docx.Write(stream)
+        End Using
+    End Sub
+
+    Friend Sub MakeJpeg(ByVal file As String, ByVal width As Integer, ByVal height As Integer)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Using picture As New System.Drawing.Bitmap(width, height)
+            picture.Save(file, System.Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
+    End Sub
+
+    Friend Sub MakePdf(ByVal file As String, ByVal pages As Integer)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Dim document As New PdfSharp.Pdf.PdfDocument()
+        For p As Integer = 1 To pages
+            document.AddPage()
+        Next
+        document.Save(file)
+    End Sub
+
+    ''' <summary>The text of each page of a PDF.</summary>
+    Friend Function PageTexts(ByVal file As String) As List(Of String)
+        Using pdf As PdfDocument = PdfDocument.Open(file)
+            Return pdf.GetPages().Select(Function(page) page.Text).ToList()
+        End Using
+    End Function
+
+    ''' <summary>For each image on a page: True when it is drawn turned.</summary>
+    Friend Function ImagesTurned(ByVal file As String, ByVal page As Integer) As List(Of Boolean)
+        Using pdf As PdfDocument = PdfDocument.Open(file)
+            Return pdf.GetPage(page).GetImages().Select(Function(image) Math.Abs(image.Bounds.Rotation) > 1).ToList()
+        End Using
+    End Function
 
     Friend Function SheetNames(ByVal file As String) As List(Of String)
         Dim book As New Aspose.Cells.Workbook(file)

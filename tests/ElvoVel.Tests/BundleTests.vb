@@ -1,0 +1,58 @@
+Imports ElvoVel
+
+<TestFixture>
+Public Class BundleTests
+
+    Private Shared Function Form(ByVal cls As Integer, ByVal output As String) As Form1
+        Dim result As Form1 = Open()
+        result.CmbClass.SelectedIndex = cls
+        result.LOut.Text = output
+        Return result
+    End Function
+
+    Private Shared Function Pages(ByVal first As String, ByVal count As Integer, ByVal ParamArray extra() As String) As String()
+        Return {first}.Concat(Enumerable.Range(2, count - 1).Select(Function(n) "第" & n & "页" & If(n - 2 < extra.Length, extra(n - 2), ""))).ToArray()
+    End Function
+
+    <Test>
+    Public Sub ClassOneBuildsTheStandardSetForTwoForms()
+        Dim input As String = NewFolder("村一")
+        Dim caseFolder As String = Path.Combine(input, "甲组")
+        Dim sub12 As Func(Of String, String) = Function(name) Path.Combine(caseFolder, "甲组-" & name)
+        For Each name As String In {"510101001", "510101002", "510101003"}
+            MakeDocx(Path.Combine(sub12("不动产权籍调查表"), name & ".docx"), Pages("|使用权|张" & Right(name, 1) & "|权利人类型|个人|" & vbLf & name, 6))
+            MakePdf(Path.Combine(sub12("宗地"), name & ".pdf"), 1)
+            MakePdf(Path.Combine(sub12("房产分户"), name & "_1.pdf"), 2)
+            MakeJpeg(Path.Combine(sub12("房屋调查表"), name & ".jpg"), 40, 60)
+            MakeJpeg(Path.Combine(sub12("指界通知书"), name & ".jpg"), 40, 60)
+            MakeJpeg(Path.Combine(sub12("权属来源"), name & "_1.jpg"), 40, 60)
+            MakeBook(Path.Combine(sub12("界址成果"), name & ".xls"), "界址点成果:0,0 J1")
+            MakeJpeg(Path.Combine(sub12("签章"), name & ".jpg"), 60, 40)
+            MakeJpeg(Path.Combine(sub12("草图"), name & ".jpg"), 40, 60)
+            MakeJpeg(Path.Combine(sub12("调查审核表"), name & ".jpg"), 40, 60)
+            MakeJpeg(Path.Combine(sub12("身份证"), name & "_张" & Right(name, 1), "a.jpg"), 60, 40)
+            MakeJpeg(Path.Combine(sub12("身份证"), name & "_张" & Right(name, 1), "b.jpg"), 40, 60)
+            MakeJpeg(Path.Combine(sub12("身份证证明"), name & ".jpg"), 40, 60)
+        Next
+        Dim output As String = NewFolder("out")
+        Dim f As Form1 = Form(0, output)
+        Dim seen As List(Of String) = Run(f, input)
+        Assert.That(seen.Last(), Does.Contain("地籍资料整理合并完毕"))
+        Dim made() As String = Directory.GetDirectories(Path.Combine(output, "村一_Pdf"))
+        Assert.That(made.Length, Iz.EqualTo(2), "two forms each without a licence")
+        Dim bundle As String = made(0)
+        Dim Q As String = Path.GetFileName(bundle).Split("_"c)(0)
+        Assert.That(Path.GetFileName(bundle), Iz.EqualTo(Q & "_张" & Right(Q, 1)))
+        Dim files = Directory.GetFiles(bundle).Select(Function(x) Path.GetFileName(x)).OrderBy(Function(x) x, StringComparer.Ordinal)
+        Assert.That(files, Iz.EqualTo({"_BDCQJDCB.pdf", "_FCFHT.pdf", "_JZDB.xls", "_QY.pdf", "_ZDT.pdf", "_ZJRZMZL.pdf", "_ZJWJ.pdf"}.Select(Function(x) Q & x)))
+        Dim texts As List(Of String) = PageTexts(Path.Combine(bundle, Q & "_BDCQJDCB.pdf"))
+        ' 签章 on page 4, 草图 on 5, form page 4 on 6, 调查审核表 on 7, page 6 on 8, 房屋调查表 on 9.
+        Assert.That(texts.Select(Function(t) If(t.StartsWith("第"), t, t.Substring(0, Math.Min(t.Length, 3)))), Iz.EqualTo({"使用权", "第2页", "第3页", "", "", "第4页", "", "第6页", ""}))
+        Assert.That(ImagesTurned(Path.Combine(bundle, Q & "_BDCQJDCB.pdf"), 4), Iz.EqualTo({True}))
+        Assert.That(ImagesTurned(Path.Combine(bundle, Q & "_BDCQJDCB.pdf"), 5), Iz.EqualTo({False}))
+        Assert.That(PageTexts(Path.Combine(bundle, Q & "_ZJRZMZL.pdf")).Count, Iz.EqualTo(2))
+        Assert.That(PageTexts(Path.Combine(bundle, Q & "_ZJWJ.pdf")).Count, Iz.EqualTo(2))
+        Assert.That(PageTexts(Path.Combine(bundle, Q & "_FCFHT.pdf")).Count, Iz.EqualTo(2))
+        Shut(f)
+    End Sub
+End Class
