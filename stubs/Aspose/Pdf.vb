@@ -55,7 +55,7 @@ Namespace Aspose.Pdf
     End Class
 
     Public Class Document
-        Friend ReadOnly Pdf As PdfSharpDocument
+        Friend Pdf As PdfSharpDocument
 
         Public Sub New(ByVal file As String)
             Using stream As New MemoryStream(IO.File.ReadAllBytes(file))
@@ -76,12 +76,18 @@ Namespace Aspose.Pdf
             End Get
         End Property
 
-        ''' <summary>The document as it stands now, opened again for importing its pages or reading their text.</summary>
+        ''' <summary>
+        ''' The document as it stands now, for saving, importing its pages or reading their text.
+        ''' PDFsharp saves a document only once, so it is opened again from what was saved.
+        ''' </summary>
         Friend Function Snapshot() As Byte()
+            Dim bytes() As Byte
             Using stream As New MemoryStream()
                 Pdf.Save(stream, False)
-                Return stream.ToArray()
+                bytes = stream.ToArray()
             End Using
+            Pdf = PdfReader.Open(New MemoryStream(bytes), PdfDocumentOpenMode.Modify)
+            Return bytes
         End Function
 
         Public Sub Save(ByVal file As String)
@@ -123,8 +129,9 @@ Namespace Aspose.Pdf
 
         ''' <summary>A copy of a page of another document, at index.</summary>
         Public Function Insert(ByVal index As Integer, ByVal page As Page) As Page
+            Dim number As Integer = page.Index
             Dim source As PdfSharpDocument = PdfReader.Open(New MemoryStream(page.Owner.Snapshot()), PdfDocumentOpenMode.Import)
-            Return New Page(Owner, Owner.Pdf.Pages.Insert(index - 1, source.Pages(page.Index - 1)))
+            Return New Page(Owner, Owner.Pdf.Pages.Insert(index - 1, source.Pages(number - 1)))
         End Function
 
         ''' <summary>Copies of all pages of another document, from index on.</summary>
@@ -194,8 +201,9 @@ Namespace Aspose.Pdf
         End Sub
 
         Public Sub Accept(ByVal absorber As Text.TextAbsorber)
+            Dim number As Integer = Index
             Using reader = UglyToad.PdfPig.PdfDocument.Open(Owner.Snapshot())
-                absorber.Text = reader.GetPage(Index).Text
+                absorber.Text = reader.GetPage(number).Text
             End Using
         End Sub
     End Class
