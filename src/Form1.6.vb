@@ -255,11 +255,11 @@ getNext:
                 Dim VackValue As String
                 VackValue = ""
                 Dim cadst2 As Boolean = False
-                ' Only the first file containing 宗地图 is considered. A PDF is appended, a DWG/DXF
+                ' Only the first file whose name contains 宗地图 is considered. A PDF is appended, a DWG/DXF
                 ' is converted first, and any other type adds no map.
                 For HcPdf = 0 To ccc - 1 Step 1
                     gets1 = gets(HcPdf)
-                    If InStr(gets1, "宗地图") <> 0 Then
+                    If InStr(Path.GetFileName(gets1), "宗地图") <> 0 Then
                         If InStr(gets1.ToLower, ".pdf") <> 0 Then
                             otherPdf = New Aspose.Pdf.Document(gets1)
                             one.Pages.Insert(one.Pages.Count + 1, otherPdf.Pages)
