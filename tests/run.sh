@@ -1,5 +1,5 @@
 #!/bin/sh
-# The test command: installs what is missing, builds, and runs the tests under Xvfb.
+# The test command: installs what is missing, builds, and runs the tests in an Xvfb display of their own.
 # An argument, if given, is a regular expression that picks tests by full name.
 set -e
 cd "$(dirname "$0")/.."
@@ -13,4 +13,10 @@ fi
 dotnet build tests/ElvoVel.Tests/ElvoVel.Tests.vbproj
 export HOME="$(mktemp -d)" MONO_IOMAP=all PATH="$PWD/stubs:$PATH"
 cd tests/ElvoVel.Tests/bin/Debug/net48
-xvfb-run -a mono ElvoVel.Tests.exe "$@"
+display=99
+while [ -e /tmp/.X$display-lock ]; do display=$((display + 1)); done
+Xvfb :$display -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
+xvfb=$!
+trap 'kill $xvfb' EXIT
+for i in $(seq 100); do [ -e /tmp/.X11-unix/X$display ] && break; sleep 0.1; done
+DISPLAY=:$display mono ElvoVel.Tests.exe "$@"

@@ -78,3 +78,15 @@ Friend Module Forms
         GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
     End Sub
 End Module
+
+Friend Module Explorer
+
+    ''' <summary>Waits up to five seconds for the explorer stand-in to be asked to open text.</summary>
+    Friend Function Opened(ByVal text As String) As Boolean
+        For i As Integer = 1 To 50
+            If File.ReadAllText(Program.ExplorerLog).Contains(text) Then Return True
+            Threading.Thread.Sleep(100)
+        Next
+        Return False
+    End Function
+End Module

@@ -29,8 +29,20 @@ Module Program
         End Sub
     End Class
 
+    ''' <summary>The loopback port of the update server stand-in, reached through http_proxy.</summary>
+    Friend ProxyPort As Integer
+    ''' <summary>Where the explorer stand-in notes what it was asked to open.</summary>
+    Friend ReadOnly ExplorerLog As String = Path.GetTempFileName()
+
     <STAThread>
     Function Main(ByVal args() As String) As Integer
+        ' Set before the first request, so that every web request of the program goes to the stand-in.
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        ProxyPort = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & ProxyPort)
+        Environment.SetEnvironmentVariable("EXPLORER_LOG", ExplorerLog)
         Dim runner As New NUnitTestAssemblyRunner(New DefaultTestAssemblyBuilder())
         Dim settings As New Dictionary(Of String, Object) From {{NUnit.FrameworkPackageSettings.NumberOfTestWorkers, 0}}
         runner.Load(GetType(Program).Assembly, settings)

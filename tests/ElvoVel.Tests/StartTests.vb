@@ -76,7 +76,7 @@ Public Class StartTests
     End Sub
 
     <Test>
-    Public Sub AboutBoxAndCloseQuestion()
+    Public Sub AboutBoxHomeLinkAndCloseQuestion()
         Dim form As Form1 = Open()
         Using answers As New Dialogs("OK")
             form.BCmdAbout.PerformClick()
@@ -88,6 +88,8 @@ Public Class StartTests
             Assert.That(answers.Seen.Single(), Does.Contain("关闭程序"))
         End Using
         Assert.That(form.Visible And Not form.IsDisposed)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.LHome, {EventArgs.Empty})
+        Assert.That(Explorer.Opened("http://www.softvendor.example"))
         Shut(form)
         Assert.That(form.Visible, Iz.False)
     End Sub
