@@ -3,15 +3,8 @@ Imports ElvoVel
 <TestFixture>
 Public Class BundleTests
 
-    Private Shared Function Form(ByVal cls As Integer, ByVal output As String) As Form1
-        Dim result As Form1 = Open()
-        result.CmbClass.SelectedIndex = cls
-        result.LOut.Text = output
-        Return result
-    End Function
-
-    Private Shared Function Pages(ByVal first As String, ByVal count As Integer, ByVal ParamArray extra() As String) As String()
-        Return {first}.Concat(Enumerable.Range(2, count - 1).Select(Function(n) "第" & n & "页" & If(n - 2 < extra.Length, extra(n - 2), ""))).ToArray()
+    Private Shared Function Pages(ByVal first As String, ByVal count As Integer) As String()
+        Return {first}.Concat(Enumerable.Range(2, count - 1).Select(Function(n) "第" & n & "页")).ToArray()
     End Function
 
     <Test>
@@ -35,7 +28,7 @@ Public Class BundleTests
             MakeJpeg(Path.Combine(sub12("身份证证明"), name & ".jpg"), 40, 60)
         Next
         Dim output As String = NewFolder("out")
-        Dim f As Form1 = Form(0, output)
+        Dim f As Form1 = OpenClass(0, output)
         Dim seen As List(Of String) = Run(f, input)
         Assert.That(seen.Last(), Does.Contain("地籍资料整理合并完毕"))
         Dim made() As String = Directory.GetDirectories(Path.Combine(output, "村一_Pdf"))
@@ -79,7 +72,7 @@ Public Class BundleTests
         MakeDocx(sub15("身份证", Q & "_身份证.docx"), "身份证复印件")
         MakeDocx(Path.Combine(caseFolder, "共有宗地.docx"), "共有宗地面积分摊说明")
         Dim output As String = NewFolder("out")
-        Dim f As Form1 = Form(1, output)
+        Dim f As Form1 = OpenClass(1, output)
         Run(f, input)
         Dim bundle As String = Path.Combine(output, "村二_Pdf", Q & "_李四")
         Dim files = Directory.GetFiles(bundle).Select(Function(x) Path.GetFileName(x).Substring(Q.Length)).OrderBy(Function(x) x, StringComparer.Ordinal)

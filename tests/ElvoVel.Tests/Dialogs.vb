@@ -65,6 +65,14 @@ Friend Module Forms
         Return form
     End Function
 
+    ''' <summary>A shown Form1 in mode 1 with the given class selected and output folder.</summary>
+    Friend Function OpenClass(ByVal cls As Integer, ByVal output As String) As ElvoVel.Form1
+        Dim form As ElvoVel.Form1 = Open()
+        form.CmbClass.SelectedIndex = cls
+        form.LOut.Text = output
+        Return form
+    End Function
+
     ''' <summary>Closes the form, answering its close question with OK.</summary>
     Friend Sub Shut(ByVal form As ElvoVel.Form1)
         Using answers As New Dialogs("OK")

@@ -16,19 +16,12 @@ Public Class WorkbookPdfTests
         MakePdf(Path.Combine(folder, "6.宗地图.pdf"), 2)
     End Sub
 
-    Private Shared Function Form(ByVal output As String) As Form1
-        Dim result As Form1 = Open()
-        result.CmbClass.SelectedIndex = 2
-        result.LOut.Text = output
-        Return result
-    End Function
-
     <Test>
     Public Sub EachParcelBecomesOnePdfInPlace()
         Dim input As String = NewFolder("村三")
         MakeParcel(Path.Combine(input, "0001"))
         MakeParcel(Path.Combine(input, "0002"))
-        Dim f As Form1 = Form(NewFolder("out"))
+        Dim f As Form1 = OpenClass(2, NewFolder("out"))
         Assert.That(Run(f, input).Last(), Does.Contain("地籍资料整理合并完毕"))
         For Each parcel As String In {"0001", "0002"}
             Dim pdf As String = Path.Combine(input, parcel, "宗地图、权调表", "权籍调查表.pdf")
@@ -48,7 +41,7 @@ Public Class WorkbookPdfTests
         MakeParcel(parcel)
         Dim report As String = Path.Combine(parcel, "房产信息", "F0001", "不动产测量报告书.xls")
         MakeBook(report, "首页:0,0 青松村", "房屋信息:1,1 青松村民委员会")
-        Dim f As Form1 = Form(NewFolder("out"))
+        Dim f As Form1 = OpenClass(2, NewFolder("out"))
         f.ChReplace.Checked = True
         f.TReplace.Text = "青松村|青菘村" & vbCrLf & "表5|第五表"
         Run(f, input)
@@ -73,7 +66,7 @@ Public Class WorkbookPdfTests
         Dim input As String = NewFolder("村五")
         MakeParcel(Path.Combine(input, "0001"))
         Dim output As String = NewFolder("out")
-        Dim f As Form1 = Form(output)
+        Dim f As Form1 = OpenClass(2, output)
         f.ChInSite.Checked = False
         Run(f, input)
         Assert.That(PageTexts(Path.Combine(output, "村五_Pdfs", "0001.pdf")).Count, Iz.EqualTo(13))
