@@ -50,6 +50,23 @@ Public Class BundleTests
     End Sub
 
     <Test>
+    Public Sub CaseFoldersOfTheWrongShapeAreSkippedAfterOneWarning()
+        Dim input As String = NewFolder("村错")
+        For Each caseName As String In {"甲", "乙"}
+            For Each name As String In {"不动产权籍调查表", "草图", "签章"}
+                Directory.CreateDirectory(Path.Combine(input, caseName, caseName & "-" & name))
+            Next
+        Next
+        Dim output As String = NewFolder("out")
+        Dim f As Form1 = OpenClass(0, output)
+        Dim seen As List(Of String) = Run(f, input)
+        Assert.That(seen.Where(Function(text) text.Contains("主目录指定错误")).Count(), Iz.EqualTo(1))
+        Assert.That(seen.Last(), Does.Contain("地籍资料整理合并完毕"))
+        Assert.That(Directory.GetFileSystemEntries(Path.Combine(output, "村错_Pdf")), Iz.Empty)
+        Shut(f)
+    End Sub
+
+    <Test>
     Public Sub ClassTwoBuildsItsSetWithBlankCopiesAndSharedPages()
         Dim input As String = NewFolder("村二")
         Dim caseFolder As String = Path.Combine(input, "乙组")

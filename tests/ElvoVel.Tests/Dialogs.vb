@@ -5,7 +5,10 @@ Friend Class Dialogs
 
     Private ReadOnly Answers As Queue(Of String)
     Private ReadOnly Done As New HashSet(Of Form)
+    Private ReadOnly Shown As New Dictionary(Of Form, Date)
     Public ReadOnly Seen As New List(Of String)
+    ''' <summary>How long a window stays open before it is answered.</summary>
+    Public Property Delay As TimeSpan = TimeSpan.Zero
     Private WithEvents Clock As New Timer With {.Interval = 100}
 
     Public Sub New(ByVal ParamArray replies() As String)
@@ -37,6 +40,8 @@ Friend Class Dialogs
     Private Sub Clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Clock.Tick
         For Each window As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If TypeOf window Is ElvoVel.Form1 OrElse Not window.Visible OrElse Done.Contains(window) Then Continue For
+            If Not Shown.ContainsKey(window) Then Shown(window) = Now
+            If Now - Shown(window) < Delay Then Continue For
             Done.Add(window)
             Seen.Add(Texts(window))
             Dim answer As String = If(Answers.Count > 0, Answers.Dequeue(), "Cancel")

@@ -59,7 +59,7 @@ Public Class ExcelTests
             MakeBook(Path.Combine(folder, "5101010010010000003其他.xls"), MarkSheet(2))
         Next
         Dim form As Form1 = ExcelForm(1)
-        Run(form, input)
+        Assert.That(Run(form, input)(0), Does.Contain("请输入您的授权码"))
         Dim summary As String = Directory.GetFiles(input, total & ".xls", SearchOption.AllDirectories).First()
         Assert.That(SheetNames(summary), Iz.EqualTo({"界址点汇总表"}))
         Dim rows As New List(Of String)

@@ -109,6 +109,43 @@ Public Class StartTests
     End Sub
 
     <Test>
+    Public Sub FolderPickersEnableDoOnlyWhenBothFoldersExist()
+        Dim form As Form1 = Open()
+        Dim output As String = NewFolder("输出")
+        form.FD.SelectedPath = output
+        Using answers As New Dialogs("OK")
+            form.BCmdOut.PerformClick()
+        End Using
+        Assert.That(form.LOut.Text, Iz.EqualTo(output))
+        Assert.That(form.BCmdDo.Enabled, Iz.False)
+        Dim input As String = NewFolder("输入")
+        form.FD.SelectedPath = input
+        Using answers As New Dialogs("OK")
+            form.BCmdIn.PerformClick()
+        End Using
+        Assert.That(form.LIn.Text, Iz.EqualTo(input))
+        Assert.That(form.BCmdDo.Enabled, Iz.True)
+        Shut(form)
+    End Sub
+
+    <Test>
+    Public Sub RunFrameCountsTimeAndRestoresControls()
+        Dim form As Form1 = Open()
+        form.CmbMode.SelectedIndex = 1
+        form.LIn.Text = NewFolder("空")
+        form.BCmdDo.Enabled = True
+        Using answers As New Dialogs("=", "OK") With {.Delay = TimeSpan.FromSeconds(1.5)}
+            form.BCmdDo.PerformClick()
+            Assert.That(answers.Seen.Last(), Does.Contain("Excel文档整理完毕"))
+        End Using
+        Assert.That(form.LT.Text, Does.Match("0?0:00:0[1-9]"))
+        Assert.That(form.Text, Iz.EqualTo(form.Tag))
+        Assert.That(form.BCmdDo.Enabled And form.BCmdIn.Enabled And form.GrpMain.Enabled And form.CmbMode.Enabled)
+        Assert.That(Explorer.Opened(form.LIn.Text))
+        Shut(form)
+    End Sub
+
+    <Test>
     Public Sub RunWithoutInputFolderSaysSo()
         Dim form As Form1 = Open()
         form.LIn.Text = "/nonexistent/input"
