@@ -9,7 +9,6 @@ Namespace Aspose.Cells
 
     Public Enum SaveFormat
         Excel97To2003
-        Xlsx
         Pdf
     End Enum
 
@@ -23,7 +22,6 @@ Namespace Aspose.Cells
 
     Public Enum LookAtType
         Contains
-        EntireContent
     End Enum
 
     Public Structure CellArea
@@ -243,13 +241,7 @@ Namespace Aspose.Cells
                     If previousCell IsNot Nothing AndAlso r = previousCell.Row AndAlso col <= previousCell.Column Then Continue For
                     Dim found As New Cell(Sheet, r, col)
                     Dim text As String = found.StringValue
-                    Dim hit As Boolean
-                    If options.RegexKey Then
-                        hit = If(options.LookAtType = LookAtType.Contains, Regex.IsMatch(text, key), Regex.IsMatch(text, "^(?:" & key & ")$"))
-                    Else
-                        hit = If(options.LookAtType = LookAtType.Contains, text.Contains(key), text = key)
-                    End If
-                    If hit Then Return found
+                    If If(options.RegexKey, Regex.IsMatch(text, key), text.Contains(key)) Then Return found
                 Next
             Next
             Return Nothing

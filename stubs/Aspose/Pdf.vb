@@ -22,7 +22,6 @@ Namespace Aspose.Pdf
     Public Enum Rotation
         None
         on90
-        on180
         on270
     End Enum
 
@@ -191,7 +190,6 @@ Namespace Aspose.Pdf
                 gfx.TranslateTransform(PdfPage.Width.Point / 2, PdfPage.Height.Point / 2)
                 Select Case image.Rotate
                     Case Rotation.on90 : gfx.RotateTransform(90)
-                    Case Rotation.on180 : gfx.RotateTransform(180)
                     Case Rotation.on270 : gfx.RotateTransform(270)
                 End Select
                 Using picture As XImage = XImage.FromFile(image.File)

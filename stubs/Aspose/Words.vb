@@ -62,8 +62,6 @@ Namespace Aspose.Words
                     ElseIf TypeOf item Is NPOI.OpenXmlFormats.Wordprocessing.CT_Br Then
                         Dim br = DirectCast(item, NPOI.OpenXmlFormats.Wordprocessing.CT_Br)
                         text.Append(If(br.type = NPOI.OpenXmlFormats.Wordprocessing.ST_BrType.page, ChrW(12), vbLf))
-                    ElseIf TypeOf item Is NPOI.OpenXmlFormats.Wordprocessing.CT_TabStop Then
-                        text.Append(vbTab)
                     End If
                 Next
             Next
