@@ -48,7 +48,7 @@ Partial Public Class Form1
         Me.Tag = Me.Text
 
         ' The output root is named after the last segment of LIn plus "_Pdf". For example, LIn
-        ' "D:\Data\Town01" with LOut "E:\Out" gives "E:\Out\Town01_Pdf". If LIn has no backslash,
+        ' "D:\Data\Town01" with LOut "E:\Out" gives "E:\Out\Town01_Pdf". If LIn has no path separator,
         ' the whole text is used.
         QjIndex = InStrRev(LIn.Text, IO.Path.DirectorySeparatorChar)
         qjtmp = LOut.Text & "\" & Mid(LIn.Text, QjIndex + 1) & "_Pdf"
