@@ -19,4 +19,4 @@ Xvfb :$display -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 &
 xvfb=$!
 trap 'kill $xvfb' EXIT
 for i in $(seq 100); do [ -e /tmp/.X11-unix/X$display ] && break; sleep 0.1; done
-DISPLAY=:$display mono ElvoVel.Tests.exe "$@"
+DISPLAY=:$display timeout 1800 mono ElvoVel.Tests.exe "$@"
