@@ -89,6 +89,11 @@ Namespace Aspose.Pdf
             Return bytes
         End Function
 
+        ''' <summary>A copy of the document as it stands now, opened for importing its pages.</summary>
+        Friend Function ImportCopy() As PdfSharpDocument
+            Return PdfReader.Open(New MemoryStream(Snapshot()), PdfDocumentOpenMode.Import)
+        End Function
+
         Public Sub Save(ByVal file As String)
             IO.File.WriteAllBytes(file, Snapshot())
         End Sub
@@ -129,13 +134,13 @@ Namespace Aspose.Pdf
         ''' <summary>A copy of a page of another document, at index.</summary>
         Public Function Insert(ByVal index As Integer, ByVal page As Page) As Page
             Dim number As Integer = page.Index
-            Dim source As PdfSharpDocument = PdfReader.Open(New MemoryStream(page.Owner.Snapshot()), PdfDocumentOpenMode.Import)
+            Dim source As PdfSharpDocument = page.Owner.ImportCopy()
             Return New Page(Owner, Owner.Pdf.Pages.Insert(index - 1, source.Pages(number - 1)))
         End Function
 
         ''' <summary>Copies of all pages of another document, from index on.</summary>
         Public Function Insert(ByVal index As Integer, ByVal pages As PageCollection) As Boolean
-            Dim source As PdfSharpDocument = PdfReader.Open(New MemoryStream(pages.Owner.Snapshot()), PdfDocumentOpenMode.Import)
+            Dim source As PdfSharpDocument = pages.Owner.ImportCopy()
             For i As Integer = 0 To source.PageCount - 1
                 Owner.Pdf.Pages.Insert(index - 1 + i, source.Pages(i))
             Next

@@ -25,16 +25,12 @@ Namespace Aspose
     Friend Module TextPdf
         Private Const Margin As Double = 50
 
-        Friend Sub UseFonts()
-            If GlobalFontSettings.FontResolver Is Nothing Then GlobalFontSettings.FontResolver = New FontFiles()
-        End Sub
-
         ''' <summary>
         ''' Writes A4 pages of text lines. With onePagePerItem each item is one page and the type
         ''' shrinks to fit; otherwise long lines wrap and a full page goes on to the next.
         ''' </summary>
         Friend Sub Write(ByVal file As String, ByVal items As List(Of List(Of String)), ByVal onePagePerItem As Boolean)
-            UseFonts()
+            If GlobalFontSettings.FontResolver Is Nothing Then GlobalFontSettings.FontResolver = New FontFiles()
             Dim document As New PdfDocument()
             For Each lines As List(Of String) In items
                 Dim size As Double = 10
@@ -79,24 +75,20 @@ Namespace Aspose
             Return result
         End Function
 
-        Private Function Width(ByVal text As String, ByVal latin As XFont, ByVal chinese As XFont) As Double
-            Dim measure As XGraphics = XGraphics.CreateMeasureContext(New XSize(595, 842), XGraphicsUnit.Point, XPageDirection.Downwards)
-            Dim total As Double = 0
-            For Each run In Runs(text)
-                total += measure.MeasureString(run.Value, If(run.Key, latin, chinese)).Width
-            Next
-            Return total
-        End Function
-
         Private Function Wrap(ByVal line As String, ByVal latin As XFont, ByVal chinese As XFont) As List(Of String)
+            Dim measure As XGraphics = XGraphics.CreateMeasureContext(New XSize(595, 842), XGraphicsUnit.Point, XPageDirection.Downwards)
             Dim result As New List(Of String)
             Dim current As String = ""
+            Dim used As Double = 0
             For Each ch As Char In line
-                If current <> "" AndAlso Width(current & ch, latin, chinese) > 595 - 2 * Margin Then
+                Dim size As Double = measure.MeasureString(ch, If(AscW(ch) < 128, latin, chinese)).Width
+                If current <> "" AndAlso used + size > 595 - 2 * Margin Then
                     result.Add(current)
                     current = ""
+                    used = 0
                 End If
                 current &= ch
+                used += size
             Next
             result.Add(current)
             Return result
