@@ -86,9 +86,9 @@ Friend Module Forms
         End Using
     End Sub
 
-    ''' <summary>Raises a control's DoubleClick as a user's double-click does.</summary>
-    Friend Sub DoubleClick(ByVal control As Control)
-        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
+    ''' <summary>Raises a control's event as a user's click does: raiser is "OnClick" or "OnDoubleClick".</summary>
+    Friend Sub Raise(ByVal control As Control, ByVal raiser As String)
+        GetType(Control).GetMethod(raiser, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
     End Sub
 End Module
 

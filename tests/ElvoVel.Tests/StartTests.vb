@@ -88,7 +88,7 @@ Public Class StartTests
             Assert.That(answers.Seen.Single(), Does.Contain("关闭程序"))
         End Using
         Assert.That(form.Visible And Not form.IsDisposed)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form.LHome, {EventArgs.Empty})
+        Raise(form.LHome, "OnClick")
         Assert.That(Explorer.Opened("http://www.softvendor.example"))
         Shut(form)
         Assert.That(form.Visible, Iz.False)
@@ -97,10 +97,10 @@ Public Class StartTests
     <Test>
     Public Sub CodeToolSwapsPairsAndHidesWhenEmptied()
         Dim form As Form1 = Open()
-        DoubleClick(form.LT)
+        Raise(form.LT, "OnDoubleClick")
         Assert.That(form.TCode.Visible, Iz.True)
         form.TCode.Text = "abcdef"
-        DoubleClick(form.TCode)
+        Raise(form.TCode, "OnDoubleClick")
         Assert.That(form.TCode.Text.Length, Iz.EqualTo(14))
         Assert.That(form.TCode.Text.Substring(4, 6), Iz.EqualTo("badcfe"))
         form.TCode.Text = " "
