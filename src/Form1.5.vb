@@ -25,7 +25,7 @@ Partial Public Class Form1
         Rge.EndColumn = 20
         Fnd.SetRange(Rge)
         Dim Cll As Aspose.Cells.Cell = Nothing
-        Dim vSV() As String = TReplace.Text.Split(New String() {vbCrLf}, StringSplitOptions.None)
+        Dim vSV() As String = TReplace.Text.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.None)
         Dim vUp As Integer = vSV.GetUpperBound(0)
         Dim sSheet As String = ""
         Dim bFind As Boolean = False

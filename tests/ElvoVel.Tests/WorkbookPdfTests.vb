@@ -43,7 +43,7 @@ Public Class WorkbookPdfTests
         MakeBook(report, "首页:0,0 青松村", "房屋信息:1,1 青松村民委员会")
         Dim f As Form1 = OpenClass(2, NewFolder("out"))
         f.ChReplace.Checked = True
-        f.TReplace.Text = "青松村|青菘村" & vbCrLf & "表5|第五表"
+        f.TReplace.Text = "青松村|青菘村" & vbLf & "表5|第五表"
         Run(f, input)
         Dim book As String = Path.Combine(parcel, "宗地图、权调表", "权籍调查表.xls")
         Assert.That(CellText(book, "首页", 0, 0), Iz.EqualTo("表0 青松村"))
