@@ -389,11 +389,11 @@ tryA:
                 End If
                 one = Nothing
                 otherPdf = Nothing
-                ' Property workbooks live in <parcel>\房产信息\<each subfolder>. Every file whose
+                ' Property workbooks live in <parcel>\<TFCXX>\<each subfolder>. Every file whose
                 ' extension contains "xls" is updated and saved in place.
                 If ChReplace.Checked = True And ChFCXX.Checked = True Then
                     Dim fcxx As String()
-                    fcxx = System.IO.Directory.GetDirectories(ss(i) & "\房产信息")
+                    fcxx = System.IO.Directory.GetDirectories(ss(i) & "\" & TFCXX.Text)
                     Dim NumSS = fcxx.GetUpperBound(0)
                     For h = 0 To NumSS
                         Dim vals As String()

@@ -39,10 +39,11 @@ Public Class WorkbookPdfTests
         Dim input As String = NewFolder("村四")
         Dim parcel As String = Path.Combine(input, "0001")
         MakeParcel(parcel)
-        Dim report As String = Path.Combine(parcel, "房产信息", "F0001", "不动产测量报告书.xls")
+        Dim report As String = Path.Combine(parcel, "FCdata", "F0001", "不动产测量报告书.xls")
         MakeBook(report, "首页:0,0 青松村", "房屋信息:1,1 青松村民委员会")
         Dim f As Form1 = OpenClass(2, NewFolder("out"))
         f.ChReplace.Checked = True
+        f.TFCXX.Text = "FCdata"
         f.TReplace.Text = "青松村|青菘村" & vbLf & "表5|第五表"
         Run(f, input)
         Dim book As String = Path.Combine(parcel, "宗地图、权调表", "权籍调查表.xls")
