@@ -39,6 +39,7 @@ Partial Public Class Form1
         Dim SfSfb As Boolean
         Dim BFCom As Boolean
         Dim MsgRet As Integer
+        Dim SaveErr As Exception
 
         ' A missing input folder returns an empty string instead of Nothing.
         If Not IO.Directory.Exists(folder) Then Return String.Empty
@@ -360,8 +361,8 @@ Partial Public Class Form1
                     End If
 
                     QjPath = qjtmp & "\" & QjName & "_" & QjZm
-                    ' From here on, runtime errors are passed over silently. Only the Err.Number
-                    ' checks after each save react, and only to error 61.
+                    ' Each save or copy below is guarded on its own. After the Err.Number check for
+                    ' error 61, the guard is switched off and any other error of that step is raised.
                     On Error Resume Next
 SavedocTop:
                     ' Executing On Error Resume Next again resets Err. A stale 61 from an earlier
@@ -377,6 +378,9 @@ SavedocTop:
                             Return sy
                         End If
                     End If
+                    SaveErr = Err.GetException()
+                    On Error GoTo 0
+                    If SaveErr IsNot Nothing Then Throw SaveErr
 
                     ADoc = Nothing
                     Mydoc = New Aspose.Pdf.Document(QjPath & "\" & QjName & "_BDCQJDCB.pdf")
@@ -401,6 +405,7 @@ SavedocTop:
                         On Error Resume Next
                         FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_FWDCB(无房).pdf")
                     End If
+                    On Error GoTo 0
 
                     ' Page size is read after the FWDCB split. Every image page created later for
                     ' this parcel, in every output file, uses this width and height.
@@ -531,6 +536,9 @@ SavedocBottom:
                             Return sy
                         End If
                     End If
+                    SaveErr = Err.GetException()
+                    On Error GoTo 0
+                    If SaveErr IsNot Nothing Then Throw SaveErr
 
                     Mydoc = Nothing
                     ' Image-only outputs start from Blank.pdf and insert pages from position 1
@@ -548,10 +556,10 @@ SavedocBottom:
 
                     For QjIndex2 = 0 To fBdj
                         Tmpr = Tmp2(QjIndex2)
-                        ' The match is a substring of the full path. A folder name or a longer
-                        ' number that contains QjName also matches; for example, QjName "1001"
-                        ' matches "11001.jpg".
-                        If InStr(Tmpr, QjName) Then
+                        ' The match is a substring of the file name, so a longer number that
+                        ' contains QjName also matches; for example, QjName "1001" matches
+                        ' "11001.jpg".
+                        If InStr(IO.Path.GetFileName(Tmpr), QjName) Then
                             imgStamp = New Aspose.Pdf.ImageStamp(Tmpr)
                             Page = Mydoc.Pages.Insert(codex)
                             Page.SetPageSize(ww, hh)
@@ -584,7 +592,7 @@ SavedocBottom:
                     fBdj = Bh11.GetUpperBound(0)
                     For QjIndex2 = 0 To fBdj
                         Tmpr = Bh11(QjIndex2)
-                        If InStr(Tmpr, QjName) Then
+                        If InStr(IO.Path.GetFileName(Tmpr), QjName) Then
                             ' Each matching Word document is converted through Tmp.pdf in LOut,
                             ' which is overwritten for every match.
                             ADoc = New Aspose.Words.Document(Tmpr)
@@ -613,6 +621,9 @@ Change2_1:
                             Return sy
                         End If
                     End If
+                    SaveErr = Err.GetException()
+                    On Error GoTo 0
+                    If SaveErr IsNot Nothing Then Throw SaveErr
                     Mydoc = Nothing
 
                     codex = 1
@@ -635,6 +646,9 @@ LoopDdjs:
                                 Return sy
                             End If
                         End If
+                        SaveErr = Err.GetException()
+                        On Error GoTo 0
+                        If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_TDDJSQS(空白).pdf")
                     End If
@@ -699,6 +713,9 @@ SavebdcdjtopA:
                             Return sy
                         End If
                     End If
+                    SaveErr = Err.GetException()
+                    On Error GoTo 0
+                    If SaveErr IsNot Nothing Then Throw SaveErr
 
                     DocComRead = ""
 
@@ -724,6 +741,9 @@ SavejzdbA:
                                 Return sy
                             End If
                         End If
+                        SaveErr = Err.GetException()
+                        On Error GoTo 0
+                        If SaveErr IsNot Nothing Then Throw SaveErr
                     End If
 
                     Me.Text = Me.Tag & "：7/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
@@ -772,6 +792,9 @@ SavejzdbAth:
                                 Return sy
                             End If
                         End If
+                        SaveErr = Err.GetException()
+                        On Error GoTo 0
+                        If SaveErr IsNot Nothing Then Throw SaveErr
                     End If
 
                     Me.Text = Me.Tag & "：8/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
@@ -791,9 +814,13 @@ LoopSplds:
                                 Return sy
                             End If
                         End If
+                        SaveErr = Err.GetException()
+                        On Error GoTo 0
+                        If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
                         FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_FCFHT(空白).pdf")
+                        On Error GoTo 0
                     End If
 
                     Me.Text = Me.Tag & "：9/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
@@ -840,9 +867,13 @@ SavejzdbAend:
                                 Return sy
                             End If
                         End If
+                        SaveErr = Err.GetException()
+                        On Error GoTo 0
+                        If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
                         FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_QY(空白).pdf")
+                        On Error GoTo 0
                     End If
 
                     Me.Text = Me.Tag & "：10/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
@@ -889,9 +920,13 @@ SavejzdbAq:
                                 Return sy
                             End If
                         End If
+                        SaveErr = Err.GetException()
+                        On Error GoTo 0
+                        If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
                         FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_ZJWJ(空白).pdf")
+                        On Error GoTo 0
                     End If
 
                     QjIndex = InStrRev(BdcZT(0), "\")
@@ -909,9 +944,13 @@ LoopBdct:
                                 Return sy
                             End If
                         End If
+                        SaveErr = Err.GetException()
+                        On Error GoTo 0
+                        If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
                         FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_ZDT(空白).pdf")
+                        On Error GoTo 0
                     End If
 
                     Me.Text = Me.Tag & "：12/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
@@ -931,9 +970,13 @@ LoopFwsjxsy:
                                 Return sy
                             End If
                         End If
+                        SaveErr = Err.GetException()
+                        On Error GoTo 0
+                        If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
                         FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_FWQSJXSYT(空白).pdf")
+                        On Error GoTo 0
                     End If
 
                     Application.DoEvents()
@@ -954,6 +997,7 @@ LoopFwsjxsy:
                     DocCom = Nothing
                     DocSay = Nothing
                 End If
+                On Error GoTo 0
 
             Else
 
@@ -1037,6 +1081,9 @@ LoopdcbA:
                             Return sy
                         End If
                     End If
+                    SaveErr = Err.GetException()
+                    On Error GoTo 0
+                    If SaveErr IsNot Nothing Then Throw SaveErr
                     ADoc = Nothing
 
                     Mydoc = New Aspose.Pdf.Document(QjPath & "\" & QjName & "_BDCQJDCB.pdf")
@@ -1184,6 +1231,7 @@ LoopSjsf:
                         If InStr(QjPath2, QjName & "_") Or (QjPath2 = QjName) Then
                             On Error Resume Next
                             FileCopy(bh3(codex), QjPath & "\" & QjName & "_FCFHT.pdf")
+                            On Error GoTo 0
                             Exit For
                         End If
                     Next
@@ -1248,6 +1296,7 @@ LoopSjsf:
                         If (InStr(QjPath2, QjName & "_") Or (QjPath2 = QjName)) And (ExtName.ToLower = ".pdf") Then
                             On Error Resume Next
                             FileCopy(bh2a(codex), QjPath & "\" & QjName & "_ZDT.pdf") '不动产证地籍图
+                            On Error GoTo 0
                             Exit For
                         End If
                     Next
@@ -1283,6 +1332,7 @@ LoopSjsf:
                                     If hh2 > ww2 Then
                                         imgObj.Width = hh
                                         imgObj.Height = ww
+                                        imgObj.Rotate = Aspose.Pdf.Rotation.on270
                                     Else
                                         imgObj.Width = ww
                                         imgObj.Height = hh
@@ -1335,8 +1385,8 @@ LoopSjsf:
                             Doc.Pages(Doc.Pages.Count).AddStamp(imgObj)
 
                             ' The first matching DbFolder(4) image goes before the DbFolder(11)
-                            ' page. _ZJWJ.pdf is saved only inside this match, so when no
-                            ' DbFolder(4) image matches, no file is written.
+                            ' page. _ZJWJ.pdf is saved after the search, so without a matching
+                            ' DbFolder(4) image it holds the DbFolder(11) page alone.
                             For codex3 = 0 To bh2img.GetUpperBound(0)
                                 Application.DoEvents()
                                 QjPath2 = IO.Path.GetFileNameWithoutExtension(bh2img(codex3))
@@ -1364,11 +1414,10 @@ LoopSjsf:
                                         imgObj.Height = hh
                                     End If
                                     Doc.Pages(1).AddStamp(imgObj)
-
-                                    Doc.Save(QjPath & "\" & QjName & "_ZJWJ.pdf")
                                     Exit For
                                 End If
                             Next
+                            Doc.Save(QjPath & "\" & QjName & "_ZJWJ.pdf")
                             Doc = Nothing
                             Application.DoEvents()
                             Exit For

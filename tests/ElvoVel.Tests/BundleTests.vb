@@ -17,7 +17,7 @@ Public Class BundleTests
             MakePdf(Path.Combine(sub12("宗地"), name & ".pdf"), 1)
             MakePdf(Path.Combine(sub12("房产分户"), name & "_1.pdf"), 2)
             MakeJpeg(Path.Combine(sub12("房屋调查表"), name & ".jpg"), 40, 60)
-            MakeJpeg(Path.Combine(sub12("指界通知书"), name & ".jpg"), 40, 60)
+            If name = "510101001" Then MakeJpeg(Path.Combine(sub12("指界通知书"), name & ".jpg"), 40, 60)
             MakeJpeg(Path.Combine(sub12("权属来源"), name & "_1.jpg"), 40, 60)
             MakeBook(Path.Combine(sub12("界址成果"), name & ".xls"), "界址点成果:0,0 J1")
             MakeJpeg(Path.Combine(sub12("签章"), name & ".jpg"), 60, 40)
@@ -43,8 +43,15 @@ Public Class BundleTests
         Assert.That(texts.Select(Function(t) If(t.StartsWith("第"), t, t.Substring(0, Math.Min(t.Length, 3)))), Iz.EqualTo({"使用权", "第2页", "第3页", "", "", "第4页", "", "第6页", ""}))
         Assert.That(ImagesTurned(Path.Combine(bundle, Q & "_BDCQJDCB.pdf"), 4), Iz.EqualTo({True}))
         Assert.That(ImagesTurned(Path.Combine(bundle, Q & "_BDCQJDCB.pdf"), 5), Iz.EqualTo({False}))
-        Assert.That(PageTexts(Path.Combine(bundle, Q & "_ZJRZMZL.pdf")).Count, Iz.EqualTo(2))
-        Assert.That(PageTexts(Path.Combine(bundle, Q & "_ZJWJ.pdf")).Count, Iz.EqualTo(2))
+        Dim identity As String = Path.Combine(bundle, Q & "_ZJRZMZL.pdf")
+        Assert.That(PageTexts(identity).Count, Iz.EqualTo(2))
+        ' The landscape 身份证 image is turned, as in the other slots.
+        Assert.That(ImagesTurned(identity, 1).Concat(ImagesTurned(identity, 2)), Iz.EquivalentTo({True, False}))
+        ' Only 510101001 has a 指界通知书 image; the others keep their 身份证证明 page alone.
+        For Each other As String In made
+            Dim otherQ As String = Path.GetFileName(other).Split("_"c)(0)
+            Assert.That(PageTexts(Path.Combine(other, otherQ & "_ZJWJ.pdf")).Count, Iz.EqualTo(If(otherQ = "510101001", 2, 1)))
+        Next
         Assert.That(PageTexts(Path.Combine(bundle, Q & "_FCFHT.pdf")).Count, Iz.EqualTo(2))
         Shut(f)
     End Sub
@@ -105,6 +112,9 @@ Public Class BundleTests
         Assert.That(application(1), Iz.EqualTo("签字页"))
         Assert.That(PageTexts(Path.Combine(bundle, Q & "_ZJRZMZL.pdf")), Iz.EqualTo({"", "身份证复印件"}))
         Assert.That(PageTexts(Path.Combine(bundle, Q & "_JZDB.pdf")), Iz.EqualTo({"J1", ""}))
+        ' An unreadable scan stops the run instead of leaving a blank page.
+        File.WriteAllText(sub15("签章", Q & ".jpg"), "not an image")
+        Assert.Catch(Sub() Run(f, input))
         Shut(f)
     End Sub
 End Class
