@@ -12,9 +12,8 @@ Partial Public Class Form1
         On Error Resume Next
         Dim WSh As Aspose.Cells.Worksheet = Wrk.Worksheets(0)
         Dim Fnd As New Aspose.Cells.FindOptions
-        ' The key is matched as a regular expression here, but Replace below substitutes it as
-        ' literal text.
-        Fnd.RegexKey = True
+        ' The key is matched as literal text, as Replace below substitutes it.
+        Fnd.RegexKey = False
         Fnd.LookInType = Aspose.Cells.LookInType.Values
         Fnd.LookAtType = Aspose.Cells.LookAtType.Contains
         Dim Rge As Aspose.Cells.CellArea
@@ -34,6 +33,7 @@ Partial Public Class Form1
             Dim vkv() As String = sKV.Split("|")
             sSheet = vkv(0)
             If (Not Wrk Is Nothing) Then
+                Cll = Nothing
                 Do
                     ' Passing the last found cell resumes after it; Nothing starts from the top.
                     Cll = Wrk.Worksheets(0).Cells.Find(sSheet, Cll, Fnd)
@@ -47,6 +47,7 @@ Partial Public Class Form1
                 Loop While (Not Cll Is Nothing) And (ReplaceOne = False)
             End If
             If (si >= 0) Then
+                Cll = Nothing
                 Do
                     Cll = WrkExcel.Worksheets(si).Cells.Find(sSheet, Cll, Fnd)
                     If (Not Cll Is Nothing) Then

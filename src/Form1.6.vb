@@ -37,6 +37,7 @@ Partial Public Class Form1
         Dim sheetCollect As String
         Dim willInsert As Integer
         Dim worksheet As Aspose.Cells.Worksheet
+        Dim SaveErr As Exception
         Me.Tag = Me.Text
         i = 0
         pdfsPath = Path.GetDirectoryName(Application.ExecutablePath)
@@ -83,9 +84,9 @@ Partial Public Class Form1
                 If j2 > 4 Then j2 = 4
             End If
             flagExit = False
-' If the first parcel folder checked lacks a TName subfolder, it is treated as one extra level.
-' Its subfolders replace ss and the loop restarts at 0. flagExit allows this only once per
-' top-level folder.
+' If the first parcel folder lacks a TName subfolder but holds subfolders, it is treated as one
+' extra level. Its subfolders replace ss and the loop restarts at 0. flagExit allows this only
+' once per top-level folder; a later parcel without TName is skipped.
 getNext:
             For i = 0 To j2
                 If ChMul.Checked = True Then
@@ -113,8 +114,8 @@ getNext:
                     op2 = Strings.Left(TFile.Text, op - 1)
                     px2 = ss(i) & "\" & TName.Text & "\" & op2 & ".pdf"
                 End If
-                If flagExit = False Then
-                    If Dir(sPath, FileAttribute.Directory) = "" Then
+                If flagExit = False And i = 0 Then
+                    If Dir(sPath, FileAttribute.Directory) = "" And Directory.GetDirectories(ss(i)).Length > 0 Then
                         j = InStrRev(ss(i), Path.DirectorySeparatorChar)
                         Dim lastName As String
                         lastName = Mid(ss(i), j + 1)
@@ -272,13 +273,12 @@ getNext:
                             ' Left keeps the dot, so "D:\p\宗地图.dwg" becomes "D:\p\宗地图." and the
                             ' converter output and the file read back are both "D:\p\宗地图..pdf".
                             VackValue = Strings.Left(gets1, j)
-                            ' Once reached, On Error Resume Next stays in force for the rest of
-                            ' this procedure, so later errors in every parcel are skipped rather
-                            ' than raised.
+                            ' A failed copy of the converter is passed over; the guard ends after it.
                             If Dir(AppPath & "\CAD2Pdf\DCCAD2Pdf.exe", FileAttribute.Normal) = "" Then
                                 ' 判断文件是否存在
                                 On Error Resume Next
                                 FileCopy(AppPath & "\CAD2Pdf\DCCAD2Pdf.dll", AppPath & "\CAD2Pdf\DCCAD2Pdf.exe")
+                                On Error GoTo 0
                             End If
                             ' Show command 0 runs the converter hidden, with CAD2Pdf as its
                             ' working folder. Output path and input path are each quoted.
@@ -374,7 +374,7 @@ getNext:
 tryA:
                 On Error Resume Next
                 one.Save(px2, Aspose.Pdf.SaveFormat.Pdf)
-                ' Runtime error 61 is "Disk full". Any other error falls through silently.
+                ' Runtime error 61 is "Disk full". Any other error is raised once the guard is off.
                 If Err.Number = 61 Then
                     ' vbOKCancel (1) Or vbYesNo (4) gives 5, which is vbRetryCancel, so the box
                     ' shows Retry and Cancel. A result of 4 (vbRetry) saves again; Cancel jumps to
@@ -387,6 +387,9 @@ tryA:
                 Else
                     Application.DoEvents()
                 End If
+                SaveErr = Err.GetException()
+                On Error GoTo 0
+                If SaveErr IsNot Nothing Then Throw SaveErr
                 one = Nothing
                 otherPdf = Nothing
                 ' Property workbooks live in <parcel>\<TFCXX>\<each subfolder>. Every file whose

@@ -4,7 +4,7 @@ Imports ElvoVel
 Public Class WorkbookPdfTests
 
     Private Shared ReadOnly SheetSpecs() As String = {"首页:0,0 表0 青松村", "宗地基本信息:0,0 表1 青松村民委员会;3,2 青松村;150,0 青松村", "界址标示表:0,0 表2", "界址点成果:0,0 表3 青松村",
-                                                      "界址说明表:0,0 表4", "宗地面积分摊:0,0 表5", "房屋基本信息:0,0 表6", "宅基地信息:0,0 表7;2,6 青松村"}
+                                                      "界址说明表:0,0 表4", "宗地面积分摊:0,0 表5", "房屋基本信息:0,0 表6", "宅基地信息:0,0 表7;2,6 青松村;5,1 青松村"}
 
     ''' <summary>A parcel folder with its survey workbook, the three scans and a two-page 宗地图.pdf.</summary>
     Private Shared Sub MakeParcel(ByVal parcel As String)
@@ -19,18 +19,28 @@ Public Class WorkbookPdfTests
     <Test>
     Public Sub EachParcelBecomesOnePdfInPlace()
         Dim input As String = NewFolder("村三")
-        MakeParcel(Path.Combine(input, "0001"))
-        MakeParcel(Path.Combine(input, "0002"))
+        For Each name As String In {"0001", "0002", "0003", "0004"}
+            Directory.CreateDirectory(Path.Combine(input, name))
+        Next
+        ' In the order the program lists them: an empty folder, a parcel, a folder holding only a
+        ' subfolder of another name, a parcel. Neither odd folder keeps the parcels from being made.
+        Dim folders() As String = Directory.GetDirectories(input)
+        MakeParcel(folders(1))
+        Directory.CreateDirectory(Path.Combine(folders(2), "扫描件"))
+        MakeParcel(folders(3))
         Dim f As Form1 = OpenClass(2, NewFolder("out"))
         Assert.That(Run(f, input).Last(), Does.Contain("地籍资料整理合并完毕"))
-        For Each parcel As String In {"0001", "0002"}
-            Dim pdf As String = Path.Combine(input, parcel, "宗地图、权调表", "权籍调查表.pdf")
+        For Each parcel As String In {folders(1), folders(3)}
+            Dim pdf As String = Path.Combine(parcel, "宗地图、权调表", "权籍调查表.pdf")
             Assert.That(PageTexts(pdf).Select(Function(t) t.Split(" "c)(0).Replace("青松村", "")),
                         Iz.EqualTo({"表0", "表1", "表2", "表0", "表3", "", "", "表4", "表0", "表5", "表6", "表7", "表0"}))
             Assert.That(ImagesTurned(pdf, 4), Iz.EqualTo({True}))
             Assert.That(ImagesTurned(pdf, 9), Iz.EqualTo({False}))
             Assert.That(ImagesTurned(pdf, 13), Iz.EqualTo({False}))
         Next
+        ' An unreadable scan in a parcel after the first saved one stops the run.
+        File.WriteAllText(Path.Combine(folders(3), "宗地图、权调表", "8.调查审核表.jpg"), "not an image")
+        Assert.Catch(Sub() Run(f, input))
         Shut(f)
     End Sub
 
@@ -54,6 +64,7 @@ Public Class WorkbookPdfTests
         Assert.That(CellText(book, "界址点成果", 0, 0), Iz.EqualTo("表3 青松村"))
         Assert.That(CellText(book, "宗地面积分摊", 0, 0), Iz.EqualTo("第五表"))
         Assert.That(CellText(book, "宅基地信息", 2, 6), Iz.EqualTo("青菘村"))
+        Assert.That(CellText(book, "宅基地信息", 5, 1), Iz.EqualTo("青松村"), "宅基地信息 takes one replacement, as in the PDF")
         Dim texts As List(Of String) = PageTexts(Path.Combine(parcel, "宗地图、权调表", "权籍调查表.pdf"))
         Assert.That(texts(1), Does.Contain("青菘村民委员会"))
         Assert.That(texts(9), Does.Contain("第五表"))
