@@ -50,7 +50,7 @@ Partial Public Class Form1
         ' Accepting the update runs it instead of processing.
         If BUpdate.Enabled Then
             Dim dRet As Integer = MsgBox("有更新版本，建议及时更新！" & vbCrLf & _
-                               "要立即更新？", vbYesNo Or vbCritical Or vbQuestion, "消息")
+                               "要立即更新？", vbYesNo Or vbQuestion, "消息")
             If dRet = vbYes Then
                 BUpdate_Click(sender, e)
                 Exit Sub
@@ -149,6 +149,7 @@ Partial Public Class Form1
         Dim subFolders() As String = Directory.GetDirectories(folder)
         Dim surveyBook As Workbook, reportBook As Workbook
         Dim surveyFile As String, reportFile As String, totalFile As String, basePath As String, dataFile As String
+        Dim saveError As Exception
         ' With no subfolders the bound is -1 and the loop does not run.
         Dim lastFolder As Integer = subFolders.GetUpperBound(0)
         basePath = Application.ExecutablePath
@@ -183,6 +184,7 @@ Partial Public Class Form1
 
             If Err.Number <> 0 Then
             Else
+                On Error GoTo 0
                 ' Caps the item index at 20, so at most 21 report folders per parcel.
                 If lastItem > 20 And CmbExcel.SelectedIndex = 0 Then
                     lastItem = 20
@@ -226,7 +228,8 @@ Partial Public Class Form1
                                 sheetName = dataBook.Worksheets(z).Name
                                 ' Only the first sheet named TSheet.Text in each workbook is read.
                                 If sheetName = TSheet.Text Then
-                                    If y = 0 Then
+                                    ' Row 1 stays empty until the first parcel is written.
+                                    If CStr(totalBook.Worksheets(0).Cells(1, 0).Value) = "" Then
                                         firstRow = 1
                                     Else
                                         ' nextRow was stepped back after the previous parcel, so
@@ -263,7 +266,7 @@ Partial Public Class Form1
                                         End If
                                     Next
                                     totalBook.Worksheets(0).Cells(firstRow, 5).Value = cellText
-                                    If y > 0 Then
+                                    If firstRow > 1 Then
                                         nextRow = nextRow + 1
                                     End If
                                     ' Point at row r, next point at r+2, segment values on r+1.
@@ -313,8 +316,8 @@ Partial Public Class Form1
                     totalBook.Worksheets(0).Cells(nextRow, 1).Value = ""
                     Do
                         ' Re-running On Error each pass clears Err, so a retry sees only the new
-                        ' save's error. Number 61 is disk full. Any other number leaves the loop
-                        ' and processing goes on.
+                        ' save's error. Number 61 is disk full. Any other error leaves the loop
+                        ' and is raised once the guard is off.
                         On Error Resume Next
                         totalBook.Save(totalFile, Aspose.Cells.SaveFormat.Excel97To2003)
                         If Err.Number = 61 Then
@@ -327,6 +330,9 @@ Partial Public Class Form1
                             Exit Do
                         End If
                     Loop
+                    saveError = Err.GetException()
+                    On Error GoTo 0
+                    If saveError IsNot Nothing Then Throw saveError
                 ElseIf CmbExcel.SelectedIndex = 0 Then
                     surveyFile = subFolders(n) & "\宗地图、权调表\权籍调查表.xls"
                     If Dir(surveyFile, FileAttribute.Normal) = "" Then
@@ -406,7 +412,7 @@ Partial Public Class Form1
                                 End If
                                 Application.DoEvents()
                             Next
-                            LST.Text = "状态：移动目标Excel表中..." & (af + 1) & "/" & (lastItem + 1) & "；" & (n + 1) & "/" & (lastFolder + 1)
+                            LST.Text = "状态：移动目标Excel表中..." & af & "/" & (lastItem + 1) & "；" & (n + 1) & "/" & (lastFolder + 1)
                         End If
                     End If
                 End If
