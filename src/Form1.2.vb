@@ -7,7 +7,8 @@ Partial Public Class Form1
     Private Function PdfToWord(ByVal sPdf As String, ByVal OutDoc As String) As Boolean
         ' The source PDF is loaded from sPdf.
         Dim Adoc As Aspose.Pdf.Document = New Aspose.Pdf.Document(sPdf)
-        Adoc.Convert("I:\PdfToWord.doc", Aspose.Pdf.PdfFormat.PDF_A_1A, Aspose.Pdf.ConvertErrorAction.None)
+        Adoc.Save(OutDoc, Aspose.Pdf.SaveFormat.Doc)
+        Return True
     End Function
 
     Private Sub BCmdIn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BCmdIn.Click
@@ -32,10 +33,10 @@ Partial Public Class Form1
         ' Dir returns "" for a missing folder, so Do is enabled only when both the input and
         ' output folders exist.
         BCmdDo.Enabled = ((Dir(LOut.Text, FileAttribute.Directory) <> "") And (Dir(LIn.Text, FileAttribute.Directory) <> ""))
-        ' The output path counts as overlapping when its text occurs anywhere in the input path.
-        ' With input "D:\Land\North" and output "D:\Land", InStr returns 1. The output then moves
-        ' to the Windows Temp folder so results are not written inside the tree being read.
-        If InStr(LIn.Text, LOut.Text) <> 0 Then
+        ' The output overlaps when it is the input folder or lies inside it. With input "D:\Land"
+        ' and output "D:\Land\Out", InStr returns 1. The output then moves to the Windows Temp
+        ' folder so results are not written inside the tree being read.
+        If LIn.Text <> "" And InStr(LOut.Text & Path.DirectorySeparatorChar, LIn.Text & Path.DirectorySeparatorChar) = 1 Then
             LOut.Text = Environ("windir") & "\Temp"
             If Dir(LOut.Text, FileAttribute.Directory) = "" Then
                 System.IO.Directory.CreateDirectory(LOut.Text)
@@ -48,7 +49,7 @@ Partial Public Class Form1
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim R As MsgBoxResult
         ' DefaultButton2 makes Cancel the default, so pressing Enter does not close the program.
-        R = MsgBox("关闭程序？", MsgBoxStyle.Question + MsgBoxStyle.Critical + MsgBoxStyle.OkCancel + MsgBoxStyle.DefaultButton2, "消息")
+        R = MsgBox("关闭程序？", MsgBoxStyle.Question + MsgBoxStyle.OkCancel + MsgBoxStyle.DefaultButton2, "消息")
         If R = MsgBoxResult.Cancel Then
             e.Cancel = True
             Exit Sub

@@ -113,11 +113,12 @@ L0:
                     UbSt = UBound(TmpFileNames)
                     BaseNameCount = 0
                     If UbSt > 1 Then
-                        MyMergPdf(TmpFileNames, Subpath, bn, FinalFileName)
-                        For i As Long = 0 To UbSt - 1
-                            On Error Resume Next
-                            Kill(Subpath & "\" & TmpFileNames(i))
-                        Next
+                        If MyMergPdf(TmpFileNames, Subpath, bn, FinalFileName) Then
+                            For i As Long = 0 To UbSt - 1
+                                On Error Resume Next
+                                Kill(Subpath & "\" & TmpFileNames(i))
+                            Next
+                        End If
                         re = False
                     End If
                     SortArr(BaseNameCount, 1) = Num
@@ -135,11 +136,12 @@ L0:
                     UbSt = UBound(TmpFileNames)
                     BaseNameCount = 0
                     If UbSt > 1 Then
-                        MyMergPdf(TmpFileNames, Subpath, bn, FinalFileName)
-                        For i As Long = 0 To UbSt - 1
-                            On Error Resume Next
-                            Kill(Subpath & "\" & TmpFileNames(i))
-                        Next
+                        If MyMergPdf(TmpFileNames, Subpath, bn, FinalFileName) Then
+                            For i As Long = 0 To UbSt - 1
+                                On Error Resume Next
+                                Kill(Subpath & "\" & TmpFileNames(i))
+                            Next
+                        End If
                         re = False
                     End If
                 Else
@@ -155,12 +157,13 @@ L0:
         TmpFileNames2 = Split(MergeFileNames, Chr(0))
         UbSt = UBound(TmpFileNames2)
         If UbSt > 1 Then
-            MyMergPdf(TmpFileNames2, Subpath, bn, FinalFileName)
-            For i As Long = 0 To UbSt - 1
-                On Error Resume Next
-                Kill(Subpath & "\" & TmpFileNames2(i))
-                Application.DoEvents()
-            Next
+            If MyMergPdf(TmpFileNames2, Subpath, bn, FinalFileName) Then
+                For i As Long = 0 To UbSt - 1
+                    On Error Resume Next
+                    Kill(Subpath & "\" & TmpFileNames2(i))
+                    Application.DoEvents()
+                Next
+            End If
             re = False
         End If
     End Function
@@ -251,20 +254,22 @@ L0:
                 If Not (Bobo(N, 0) Like BeginNm & "*") And BaseName <> "" Then
                     Exit For
                 Else
+                    Doc1 = Nothing
                     Doc1 = New Aspose.Pdf.Document(Path & "\" & Bobo(N, 0) & ".pdf")
                     On Error Resume Next
                     Doc.Pages.Add(Doc1.Pages)
                     Me.Text = Me.Tag & "  正在合并Pdf中..." & N + 1 & "/" & SplitCount & "；已合并" & HasDoneC
-                    On Error Resume Next
-                    Kill(Path & "\" & Bobo(N, 0) & ".pdf")
+                    ' A source is deleted only when it was opened and its pages were added.
+                    If Err.Number = 0 Then Kill(Path & "\" & Bobo(N, 0) & ".pdf")
                 End If
             End If
             Application.DoEvents()
         Next
         On Error Resume Next
         Doc.Save(PdfName)
-        On Error Resume Next
-        Kill(Path & "\" & Bobo(0, 0) & ".pdf")
+        ' True when the merged file was saved; only then is the first source deleted.
+        MyMergPdf = (Err.Number = 0)
+        If MyMergPdf Then Kill(Path & "\" & Bobo(0, 0) & ".pdf")
         If ChAllToOne.Checked = True Then
             If HasDoneC > 5 And VLD = False Then Abort = True
         Else
@@ -292,7 +297,8 @@ L0:
             Beep()
             Exit Sub
         End If
-        If InStr(LOut.Text, FD.SelectedPath) = 0 Then
+        ' An empty pick, or one inside the input folder, is refused.
+        If FD.SelectedPath <> "" And (LIn.Text = "" Or InStr(FD.SelectedPath & Path.DirectorySeparatorChar, LIn.Text & Path.DirectorySeparatorChar) <> 1) Then
             LOut.Text = FD.SelectedPath
             BCmdDo.Enabled = Not (Dir(LOut.Text, FileAttribute.Directory) = "") And Not (Dir(LIn.Text, FileAttribute.Directory) = "")
         Else

@@ -9,14 +9,7 @@ Namespace Aspose.Pdf
 
     Public Enum SaveFormat
         Pdf
-    End Enum
-
-    Public Enum PdfFormat
-        PDF_A_1A
-    End Enum
-
-    Public Enum ConvertErrorAction
-        None
+        Doc
     End Enum
 
     Public Enum Rotation
@@ -99,11 +92,8 @@ Namespace Aspose.Pdf
         End Sub
 
         Public Sub Save(ByVal file As String, ByVal format As SaveFormat)
+            If format = SaveFormat.Doc Then Throw New NotSupportedException("The Aspose.Pdf stand-in does not convert PDF to Word.")
             Save(file)
-        End Sub
-
-        Public Sub Convert(ByVal file As String, ByVal format As PdfFormat, ByVal action As ConvertErrorAction)
-            Throw New NotSupportedException("The Aspose.Pdf stand-in does not convert to PDF/A.")
         End Sub
     End Class
 
