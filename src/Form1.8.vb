@@ -65,7 +65,7 @@ Partial Public Class Form1
         Dim AResult As Boolean = mDownloadFile("http://www.softvendor.example/downs/" & AppTitle & ".rar", AppPath & "\" & AppTitle & ".rar")
         If AResult Then
             Dim AR2 As MsgBoxResult
-            Shell("explorer.exe /select, " & AppPath & "\" & AppTitle & ".rar", AppWinStyle.NormalFocus)
+            Shell("explorer.exe /select, """ & AppPath & "\" & AppTitle & ".rar""", AppWinStyle.NormalFocus)
             AR2 = MsgBox("更新文件下载完毕！请关闭程序，右键该升级包，选择解压到当前文件夹下覆盖所有完成更新。" & vbCrLf & "立即更新？", MsgBoxStyle.YesNo Or MsgBoxStyle.Information, "消息")
             If AR2 = MsgBoxResult.Yes Then
                 End
@@ -136,6 +136,9 @@ Partial Public Class Form1
         Dim ARes As String = TName.Text.Trim
         If ARes = "" AndAlso CmbClass.SelectedIndex = 2 Then ARes = "宗地图、权调表"
         TName.Text = ARes
+        ARes = TFile.Text.Trim
+        If ARes = "" AndAlso CmbClass.SelectedIndex = 2 Then ARes = "权籍调查表.xls"
+        TFile.Text = ARes
 
     End Sub
 

@@ -17,16 +17,16 @@ Partial Public Class Form1
     ''' The ANSI entry point matches Declare's default ANSI string marshalling, so paths are
     ''' converted to the system code page.
     ''' </summary>
-    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As Long, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Long) As Long
+    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As IntPtr, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As IntPtr
     ''' <summary>
     ''' Only path parts followed by a backslash are created, so a folder path needs a trailing "\"
     ''' for its last folder to be made. Nonzero return means success.
     ''' </summary>
-    Private Declare Function MakeSureDirectoryPathExists Lib "imagehlp.dll " (ByVal DirPath As String) As Long
+    Private Declare Function MakeSureDirectoryPathExists Lib "imagehlp.dll " (ByVal DirPath As String) As Integer
     ''' <summary>
     ''' ANSI entry point; nonzero return means the path exists, zero means it does not.
     ''' </summary>
-    Private Declare Function PathFileExists Lib "shlwapi" Alias "PathFileExistsA" (ByVal pszPath As String) As Long
+    Private Declare Function PathFileExists Lib "shlwapi" Alias "PathFileExistsA" (ByVal pszPath As String) As Integer
 
     Dim MyInputReg As String
     Dim CustomStr As String = ""
