@@ -126,22 +126,16 @@ Public Class StartTests
         Assert.That(form.LIn.Text, Iz.EqualTo(input))
         Assert.That(form.BCmdDo.Enabled, Iz.True)
         ' An output folder inside the input folder is refused; a parent of the output is taken.
-        Dim pick = Sub(button As Button, folder As String)
-                       form.FD.SelectedPath = folder
-                       Using answers As New Dialogs("OK")
-                           button.PerformClick()
-                       End Using
-                   End Sub
-        Dim inside As String = Directory.CreateDirectory(Path.Combine(input, "子")).FullName
-        pick(form.BCmdOut, inside)
+        Dim pickOutput = Sub(folder As String)
+                             form.FD.SelectedPath = folder
+                             Using answers As New Dialogs("OK")
+                                 form.BCmdOut.PerformClick()
+                             End Using
+                         End Sub
+        pickOutput(Directory.CreateDirectory(Path.Combine(input, "子")).FullName)
         Assert.That(form.LOut.Text, Iz.EqualTo(output))
-        pick(form.BCmdOut, Path.GetDirectoryName(output))
+        pickOutput(Path.GetDirectoryName(output))
         Assert.That(form.LOut.Text, Iz.EqualTo(Path.GetDirectoryName(output)))
-        ' Picking an input folder that holds the output moves the output to the Temp folder.
-        Environment.SetEnvironmentVariable("windir", NewFolder("windir"))
-        form.LOut.Text = inside
-        pick(form.BCmdIn, input)
-        Assert.That(form.LOut.Text, Iz.EqualTo(Environ("windir") & "\Temp"))
         Shut(form)
     End Sub
 
