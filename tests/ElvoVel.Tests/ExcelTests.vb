@@ -77,12 +77,11 @@ Public Class ExcelTests
         Dim made As Integer = Enumerable.Range(1, 6).Count(Function(n) File.Exists(Path.Combine(input, "村" & n, total, total & ".xls")))
         Assert.That(made, Iz.EqualTo(5))
         ' A summary that cannot be saved, and then an unreadable data workbook, stop the run.
-        Dim done As String = Enumerable.Range(1, 6).Select(Function(n) Path.Combine(input, "村" & n, total)).First(Function(folder) File.Exists(Path.Combine(folder, total & ".xls")))
-        File.Delete(Path.Combine(done, total & ".xls"))
-        Directory.CreateDirectory(Path.Combine(done, total & ".xls"))
+        File.Delete(summary)
+        Directory.CreateDirectory(summary)
         Assert.Catch(Sub() Run(form, input))
-        Directory.Delete(Path.Combine(done, total & ".xls"))
-        File.WriteAllText(Path.Combine(done, "5101010010010000009地籍调查表.xls"), "not a workbook")
+        Directory.Delete(summary)
+        File.WriteAllText(Path.Combine(Path.GetDirectoryName(summary), "5101010010010000009地籍调查表.xls"), "not a workbook")
         Assert.Catch(Sub() Run(form, input))
         Shut(form)
     End Sub
