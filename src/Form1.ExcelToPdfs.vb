@@ -282,7 +282,7 @@ getNext:
                             End If
                             ' Show command 0 runs the converter hidden, with CAD2Pdf as its
                             ' working folder. Output path and input path are each quoted.
-                            ShellExecute(0, "open", "DCCAD2Pdf.exe", " /r /e /f 105" & " /d " & """" & VackValue & ".pdf" & """" & " """ & gets1 & """", AppPath & "\CAD2Pdf", 0)
+                            ShellExecute(IntPtr.Zero, "open", "DCCAD2Pdf.exe", " /r /e /f 105" & " /d " & """" & VackValue & ".pdf" & """" & " """ & gets1 & """", AppPath & "\CAD2Pdf", 0)
                             ' Polls until CheckApplicationIsRunMe no longer finds the converter.
                             ' DoEvents keeps the form responsive meanwhile.
                             Do
@@ -376,10 +376,8 @@ tryA:
                 one.Save(px2, Aspose.Pdf.SaveFormat.Pdf)
                 ' Runtime error 61 is "Disk full". Any other error is raised once the guard is off.
                 If Err.Number = 61 Then
-                    ' vbOKCancel (1) Or vbYesNo (4) gives 5, which is vbRetryCancel, so the box
-                    ' shows Retry and Cancel. A result of 4 (vbRetry) saves again; Cancel jumps to
-                    ' L1 and ends the whole run.
-                    If MsgBox(Strings.Left(px2, 1) & "盘空间不足，请释放磁盘空间之后重试保存。", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息") = 4 Then
+                    ' Retry saves again; Cancel jumps to L1 and ends the whole run.
+                    If MsgBox(Strings.Left(px2, 1) & "盘空间不足，请释放磁盘空间之后重试保存。", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息") = MsgBoxResult.Retry Then
                         GoTo tryA
                     Else
                         GoTo L1

@@ -103,13 +103,13 @@ L0:
                     If BaseNameCount = 1 Then
                         MergeFileNames = ""
                     End If
-                    MergeFileNames = MergeFileNames & myfiles(N) & Chr(0)
+                    MergeFileNames = MergeFileNames & myfiles(N) & vbNullChar
                     FinalFileName = Subpath & "\" & BaseName & ".pdf"
                 Else
                     LstFileName = ""
                     Dim TmpFileNames() As String
-                    TmpFileNames = Split(MergeFileNames, Chr(0))
-                    MergeFileNames = myfiles(N) & Chr(0)
+                    TmpFileNames = Split(MergeFileNames, vbNullChar)
+                    MergeFileNames = myfiles(N) & vbNullChar
                     UbSt = UBound(TmpFileNames)
                     BaseNameCount = 0
                     If UbSt > 1 Then
@@ -131,8 +131,8 @@ L0:
                     bn = LstFileName
                     LstFileName = ""
                     Dim TmpFileNames() As String
-                    TmpFileNames = Split(MergeFileNames, Chr(0))
-                    MergeFileNames = myfiles(N) & Chr(0)
+                    TmpFileNames = Split(MergeFileNames, vbNullChar)
+                    MergeFileNames = myfiles(N) & vbNullChar
                     UbSt = UBound(TmpFileNames)
                     BaseNameCount = 0
                     If UbSt > 1 Then
@@ -154,7 +154,7 @@ L0:
             Application.DoEvents()
         Next
         Dim TmpFileNames2() As String
-        TmpFileNames2 = Split(MergeFileNames, Chr(0))
+        TmpFileNames2 = Split(MergeFileNames, vbNullChar)
         UbSt = UBound(TmpFileNames2)
         If UbSt > 1 Then
             If MyMergPdf(TmpFileNames2, Subpath, bn, FinalFileName) Then
@@ -280,10 +280,10 @@ L0:
 
     Private Sub BCmdAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BCmdAbout.Click
         Dim aboutstr As String
-        aboutstr = "本程序为地籍勘测资料专用整理器，为您省时省心省力！" + Chr(13) + Chr(10) _
-            + "本品由示例开发团队出品！" + Chr(13) + Chr(10) _
-            + "版权所有，未经许可，不得分发、复制、仿制、盗损、破解、挪用，违者必究！" + Chr(13) + Chr(10) _
-            + "技术支持与反馈、联系：QQ10000000；support@example.com" + Chr(13) + Chr(10) _
+        aboutstr = "本程序为地籍勘测资料专用整理器，为您省时省心省力！" + vbCrLf _
+            + "本品由示例开发团队出品！" + vbCrLf _
+            + "版权所有，未经许可，不得分发、复制、仿制、盗损、破解、挪用，违者必究！" + vbCrLf _
+            + "技术支持与反馈、联系：QQ10000000；support@example.com" + vbCrLf _
             + "支付宝：support@example.com，微信：13800000000。"
         MsgBox(aboutstr, MsgBoxStyle.Information, "消息")
     End Sub

@@ -87,7 +87,7 @@ Partial Public Class Form1
                 ' folders are skipped without showing the prompt again.
                 If SfDirValid = False Then
                     MsgRet = MsgBox("主目录指定错误，请尝试指定现有主目录的上一级或者下一级目录作为主目录！" & vbCrLf & _
-                                                 "取消则自动忽略不处理不符合规范的主目录。", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                                                 "取消则自动忽略不处理不符合规范的主目录。", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                 End If
                 ' Only a Retry result ends the whole run here. Any other result skips this case
                 ' folder and moves on to the next one.
@@ -371,7 +371,7 @@ SavedocTop:
                     On Error Resume Next
                     ADoc.Save(QjPath & "\" & QjName & "_BDCQJDCB.pdf", Aspose.Words.SaveFormat.Pdf)
                     If Err.Number = 61 Then
-                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                         If MsgRet = MsgBoxResult.Retry Then
                             GoTo SavedocTop
                         Else
@@ -529,7 +529,7 @@ SavedocBottom:
                     On Error Resume Next
                     Mydoc.Save(QjPath & "\" & QjName & "_BDCQJDCB.pdf")
                     If Err.Number = 61 Then
-                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                         If MsgRet = MsgBoxResult.Retry Then
                             GoTo SavedocBottom
                         Else
@@ -614,7 +614,7 @@ Change2_1:
                     On Error Resume Next
                     Mydoc.Save(QjPath & "\" & QjName & "_ZJRZMZL.pdf")
                     If Err.Number = 61 Then
-                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                         If MsgRet = MsgBoxResult.Retry Then
                             GoTo Change2_1
                         Else
@@ -639,7 +639,7 @@ LoopDdjs:
                         On Error Resume Next
                         FileCopy(Path0 & Tmpr, QjPath & "\" & QjName & "_TDDJSQS.pdf")
                         If Err.Number = 61 Then
-                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo LoopDdjs
                             Else
@@ -706,7 +706,7 @@ SavebdcdjtopA:
                     On Error Resume Next
                     Mydoc.Save(QjPath & "\" & QjName & "_BDCDJSQS.pdf")
                     If Err.Number = 61 Then
-                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                         If MsgRet = MsgBoxResult.Retry Then
                             GoTo SavebdcdjtopA
                         Else
@@ -734,7 +734,7 @@ SavejzdbA:
                         On Error Resume Next
                         wbtop.Save(QjPath & "\" & QjName & "_JZDB.pdf", Aspose.Cells.SaveFormat.Pdf)
                         If Err.Number = 61 Then
-                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo SavejzdbA
                             Else
@@ -785,7 +785,7 @@ SavejzdbAth:
                         On Error Resume Next
                         Mydoc.Save(QjPath & "\" & QjName & "_SJD.pdf")
                         If Err.Number = 61 Then
-                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo SavejzdbAth
                             Else
@@ -807,7 +807,7 @@ LoopSplds:
                         On Error Resume Next
                         FileCopy(Path0 & Tmpr, QjPath & "\" & QjName & "_FCFHT.pdf") '房产房屋
                         If Err.Number = 61 Then
-                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo LoopSplds
                             Else
@@ -860,7 +860,7 @@ SavejzdbAend:
                         On Error Resume Next
                         Mydoc.Save(QjPath & "\" & QjName & "_QY.pdf")
                         If Err.Number = 61 Then
-                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo SavejzdbAend
                             Else
@@ -913,7 +913,7 @@ SavejzdbAq:
                         On Error Resume Next
                         Mydoc.Save(QjPath & "\" & QjName & "_ZJWJ.pdf") '证件文件复印件
                         If Err.Number = 61 Then
-                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo SavejzdbAq
                             Else
@@ -937,7 +937,7 @@ LoopBdct:
                         On Error Resume Next
                         FileCopy(Path0 & Tmpr, QjPath & "\" & QjName & "_ZDT.pdf") '不动产证地籍图与宗地图
                         If Err.Number = 61 Then
-                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo LoopBdct
                             Else
@@ -963,7 +963,7 @@ LoopFwsjxsy:
                         On Error Resume Next
                         FileCopy(Path0 & Tmpr, QjPath & "\" & QjName & "_FWQSJXSYT.pdf")
                         If Err.Number = 61 Then
-                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                            MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo LoopFwsjxsy
                             Else
@@ -1074,7 +1074,7 @@ LoopdcbA:
                     On Error Resume Next
                     ADoc.Save(QjPath & "\" & QjName & "_BDCQJDCB.pdf", Aspose.Words.SaveFormat.Pdf)
                     If Err.Number = 61 Then
-                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.OkCancel Or MsgBoxStyle.YesNo Or MsgBoxStyle.Critical, "消息")
+                        MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                         If MsgRet = MsgBoxResult.Retry Then
                             GoTo LoopdcbA
                         Else
