@@ -371,16 +371,16 @@ getNext:
                         Exit For
                     End If
                 Next
-tryA:
+SavePdf:
                 On Error Resume Next
                 one.Save(px2, Aspose.Pdf.SaveFormat.Pdf)
                 ' Runtime error 61 is "Disk full". Any other error is raised once the guard is off.
                 If Err.Number = 61 Then
-                    ' Retry saves again; Cancel jumps to L1 and ends the whole run.
+                    ' Retry saves again; Cancel jumps to Finish and ends the whole run.
                     If MsgBox(Strings.Left(px2, 1) & "盘空间不足，请释放磁盘空间之后重试保存。", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息") = MsgBoxResult.Retry Then
-                        GoTo tryA
+                        GoTo SavePdf
                     Else
-                        GoTo L1
+                        GoTo Finish
                     End If
                 Else
                     Application.DoEvents()
@@ -432,7 +432,7 @@ tryA:
             Next
         Next
 ' Reached after all folders, or when a disk-full save is cancelled.
-L1:
+Finish:
         LST.Text = "状态：处理完毕！"
     End Function
 

@@ -14,13 +14,12 @@ Partial Public Class Form1
 #Region " 合成PDF文件 "
     ''' <summary>
     ''' For each case folder under folder, writes one subfolder per survey form under the output
-    ''' root, holding a fixed set of named PDFs. sy is never assigned in this function, so every
-    ''' return except the missing-folder one yields Nothing.
+    ''' root, holding a fixed set of named PDFs. Every return except the missing-folder one
+    ''' yields Nothing.
     ''' </summary>
     Public Function SearchFile(folder As String, Optional ByVal PdfMerge As Boolean = False) As Object
         Dim QjIndex As Integer
         Dim QjPath As String, QjName As String
-        Dim sy As Object
         Dim Tmp() As String, Tmp2() As String
         Dim Bh2() As String
         Dim SfYd As Boolean
@@ -30,7 +29,7 @@ Partial Public Class Form1
         Dim Doc As Object
         Dim Page As Object
         Dim Mydoc As Aspose.Pdf.Document
-        Dim ww As Integer, hh As Integer, hh2 As Integer, ww2 As Integer
+        Dim ww As Integer, hh As Integer, imageWidth As Integer, imageHeight As Integer
         Dim QjZm As String
         Dim QjPath2 As String
         Dim SfTh As Boolean
@@ -59,8 +58,8 @@ Partial Public Class Form1
 
         ' Blank.pdf is read from the executable's directory. It serves both as the placeholder
         ' copy and as the one-page base for image-only PDFs.
-        Dim xVld As String = Application.ExecutablePath
-        xVld = IO.Path.GetDirectoryName(xVld)
+        Dim exeFolder As String = Application.ExecutablePath
+        exeFolder = IO.Path.GetDirectoryName(exeFolder)
 
         TeVld = Vld2Test()
         VLD = VLD Or MyVLD
@@ -72,27 +71,27 @@ Partial Public Class Form1
 
         For bhIndex = 0 To TmpIndex
             SfSfb = False
-            If ShutMe Then Return sy
-            Dim SfDirValid As Boolean
+            If ShutMe Then Return Nothing
+            Dim wrongShapeWarned As Boolean
             Dim DbFolder() As String = System.IO.Directory.GetDirectories(Bh2(bhIndex))
             Array.Sort(DbFolder, StringComparer.Ordinal)
             QjIndex = DbFolder.GetUpperBound(0)
             ' Subfolder positions are fixed by index. Standard mode needs exactly 12 subfolders
             ' (upper bound 11) and ChMode2 needs exactly 15 (upper bound 14). Every DbFolder(n)
-            ' below relies on the order GetDirectories returns, so subfolder names must sort into
+            ' below relies on the ordinal order of the names, so subfolder names must sort into
             ' the expected positions.
             If (QjIndex <> 11 And ChMode2.Checked = False) Or (QjIndex <> 14 And ChMode2.Checked) Then
-                ' SfDirValid is declared inside the loop without an initializer, so it keeps its
-                ' value across iterations. Once it is set to True, later nonconforming case
+                ' wrongShapeWarned is declared inside the loop without an initializer, so it keeps
+                ' its value across iterations. Once it is set to True, later nonconforming case
                 ' folders are skipped without showing the prompt again.
-                If SfDirValid = False Then
+                If wrongShapeWarned = False Then
                     MsgRet = MsgBox("主目录指定错误，请尝试指定现有主目录的上一级或者下一级目录作为主目录！" & vbCrLf & _
                                                  "取消则自动忽略不处理不符合规范的主目录。", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                 End If
                 ' Only a Retry result ends the whole run here. Any other result skips this case
                 ' folder and moves on to the next one.
-                If MsgRet = MsgBoxResult.Retry And Not SfDirValid Then Return sy
-                SfDirValid = True
+                If MsgRet = MsgBoxResult.Retry And Not wrongShapeWarned Then Return Nothing
+                wrongShapeWarned = True
 
             ElseIf ChMode2.Checked Then
                 Dim CurBh As String
@@ -301,7 +300,6 @@ Partial Public Class Form1
                     DocSay = Nothing
                 End If
 
-0:
                 For FileIndex = 0 To FileMax
                     SfFwDcb = False
                     If ShutMe Then
@@ -327,7 +325,6 @@ Partial Public Class Form1
                     Dim codex As Integer = 3
                     Dim Mydoc2 As Aspose.Pdf.Document
 
-11:
                     Dim strBody As String = ADoc.Document.Range.Text
                     SfFwDcb = (InStr(strBody, "房屋基本信息调查表") <> 0)
                     SfGyFMD = (InStr(strBody, "共有/共用宗地面积分摊表") <> 0)
@@ -375,7 +372,7 @@ SavedocTop:
                         If MsgRet = MsgBoxResult.Retry Then
                             GoTo SavedocTop
                         Else
-                            Return sy
+                            Return Nothing
                         End If
                     End If
                     SaveErr = Err.GetException()
@@ -393,7 +390,7 @@ SavedocTop:
                     ' the moved page.
                     If SfFwDcb Then
                         Dim Mydocc As Aspose.Pdf.Document
-                        Mydocc = New Aspose.Pdf.Document(xVld & "\Blank.pdf")
+                        Mydocc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                         Page = Mydoc.Pages(Mydoc.Pages.Count)
                         Mydocc.Pages.Insert(1, Page)
                         Mydocc.Pages.Delete(2)
@@ -403,7 +400,7 @@ SavedocTop:
                         Mydoc.Save(QjPath & "\" & QjName & "_BDCQJDCB.pdf")
                     Else
                         On Error Resume Next
-                        FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_FWDCB(无房).pdf")
+                        FileCopy(exeFolder & "\Blank.pdf", QjPath & "\" & QjName & "_FWDCB(无房).pdf")
                     End If
                     On Error GoTo 0
 
@@ -426,12 +423,10 @@ SavedocTop:
                         Page = Mydoc.Pages.Insert(codex)
                         Page.SetPageSize(ww, hh)
 
-                        ' The names are swapped: hh2 holds the image width and ww2 its height. hh2
-                        ' > ww2 therefore means a landscape image. On a 595×842 page, a 3000×2000
-                        ' image gets a stamp of 842×595 rotated 270 degrees, so it fills the
-                        ' portrait page.
-                        hh2 = imgStamp.Width
-                        ww2 = imgStamp.Height
+                        ' A landscape image is turned to fill the portrait page. On a 595×842 page,
+                        ' a 3000×2000 image gets a stamp of 842×595 rotated 270 degrees.
+                        imageWidth = imgStamp.Width
+                        imageHeight = imgStamp.Height
                         Mydoc.Pages(codex).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                         imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                         imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -439,7 +434,7 @@ SavedocTop:
                         imgStamp.Background = False
                         imgStamp.setStampId(Mydoc.Pages.Count)
 
-                        If hh2 > ww2 Then
+                        If imageWidth > imageHeight Then
                             imgStamp.Width = hh
                             imgStamp.Height = ww
 
@@ -490,8 +485,8 @@ SavedocTop:
                         Page = Mydoc.Pages.Insert(codex)
                         Page.SetPageSize(ww, hh)
 
-                        hh2 = imgStamp.Width
-                        ww2 = imgStamp.Height
+                        imageWidth = imgStamp.Width
+                        imageHeight = imgStamp.Height
                         Mydoc.Pages(codex).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                         imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                         imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -499,7 +494,7 @@ SavedocTop:
                         imgStamp.Background = False
                         imgStamp.setStampId(Mydoc.Pages.Count)
 
-                        If hh2 > ww2 Then
+                        If imageWidth > imageHeight Then
                             imgStamp.Width = hh
                             imgStamp.Height = ww
 
@@ -516,7 +511,6 @@ SavedocTop:
                         Mydoc.Pages.Delete(codex)
                     End If
 
-111:
                     ' Shared-document pages always go at the very end of the survey PDF.
                     If dtDoc Then
                         If Not (DocCom Is Nothing) Then
@@ -533,7 +527,7 @@ SavedocBottom:
                         If MsgRet = MsgBoxResult.Retry Then
                             GoTo SavedocBottom
                         Else
-                            Return sy
+                            Return Nothing
                         End If
                     End If
                     SaveErr = Err.GetException()
@@ -545,7 +539,7 @@ SavedocBottom:
                     ' upward, so the original blank page stays last. It is removed only when
                     ' something was inserted. Otherwise the blank page itself is saved as the
                     ' placeholder.
-                    Mydoc = New Aspose.Pdf.Document(xVld & "\Blank.pdf")
+                    Mydoc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                     Dim fBdj As Integer = 0
                     fBdj = Tmp2.GetUpperBound(0)
                     codex = 1
@@ -564,8 +558,8 @@ SavedocBottom:
                             Page = Mydoc.Pages.Insert(codex)
                             Page.SetPageSize(ww, hh)
 
-                            hh2 = imgStamp.Width
-                            ww2 = imgStamp.Height
+                            imageWidth = imgStamp.Width
+                            imageHeight = imgStamp.Height
                             Mydoc.Pages(codex).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                             imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                             imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -573,7 +567,7 @@ SavedocBottom:
                             imgStamp.Background = False
                             imgStamp.setStampId(Mydoc.Pages.Count)
 
-                            If hh2 > ww2 Then
+                            If imageWidth > imageHeight Then
                                 imgStamp.Width = hh
                                 imgStamp.Height = ww
 
@@ -610,15 +604,15 @@ SavedocBottom:
                     If SfTh Then
                         Mydoc.Pages.Delete(Mydoc.Pages.Count)
                     End If
-Change2_1:
+SaveZjrzmzl:
                     On Error Resume Next
                     Mydoc.Save(QjPath & "\" & QjName & "_ZJRZMZL.pdf")
                     If Err.Number = 61 Then
                         MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                         If MsgRet = MsgBoxResult.Retry Then
-                            GoTo Change2_1
+                            GoTo SaveZjrzmzl
                         Else
-                            Return sy
+                            Return Nothing
                         End If
                     End If
                     SaveErr = Err.GetException()
@@ -643,14 +637,14 @@ LoopDdjs:
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo LoopDdjs
                             Else
-                                Return sy
+                                Return Nothing
                             End If
                         End If
                         SaveErr = Err.GetException()
                         On Error GoTo 0
                         If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
-                        FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_TDDJSQS(空白).pdf")
+                        FileCopy(exeFolder & "\Blank.pdf", QjPath & "\" & QjName & "_TDDJSQS(空白).pdf")
                     End If
 
                     ' TmpDoc.pdf is generated from DbFolder(0) once per case folder and then
@@ -667,8 +661,7 @@ LoopDdjs:
 
                     Me.Text = Me.Tag & "：5/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
-55:
-                    Mydoc = New Aspose.Pdf.Document(xVld & "\Blank.pdf")
+                    Mydoc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                     Mydoc2 = New Aspose.Pdf.Document(LOut.Text & "\TmpDoc.pdf")
 
                     Dim DocComPageCount,
@@ -710,7 +703,7 @@ SavebdcdjtopA:
                         If MsgRet = MsgBoxResult.Retry Then
                             GoTo SavebdcdjtopA
                         Else
-                            Return sy
+                            Return Nothing
                         End If
                     End If
                     SaveErr = Err.GetException()
@@ -738,7 +731,7 @@ SavejzdbA:
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo SavejzdbA
                             Else
-                                Return sy
+                                Return Nothing
                             End If
                         End If
                         SaveErr = Err.GetException()
@@ -754,13 +747,13 @@ SavejzdbA:
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
                     If Tmpr <> "" Then
 
-                        Mydoc = New Aspose.Pdf.Document(xVld & "\Blank.pdf")
+                        Mydoc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                         imgStamp = New Aspose.Pdf.ImageStamp(Path0 & Tmpr)
                         Page = Mydoc.Pages.Insert(1)
                         Page.SetPageSize(ww, hh)
 
-                        hh2 = imgStamp.Width
-                        ww2 = imgStamp.Height
+                        imageWidth = imgStamp.Width
+                        imageHeight = imgStamp.Height
                         Mydoc.Pages(1).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                         imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                         imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -768,7 +761,7 @@ SavejzdbA:
                         imgStamp.Background = False
                         imgStamp.setStampId(1)
 
-                        If hh2 > ww2 Then
+                        If imageWidth > imageHeight Then
                             imgStamp.Width = hh
                             imgStamp.Height = ww
 
@@ -781,15 +774,15 @@ SavejzdbA:
                         ' Removes the Blank.pdf base page, which the insert at 1 pushed to the
                         ' end.
                         Mydoc.Pages.Delete(Mydoc.Pages.Count)
-SavejzdbAth:
+SaveSjd:
                         On Error Resume Next
                         Mydoc.Save(QjPath & "\" & QjName & "_SJD.pdf")
                         If Err.Number = 61 Then
                             MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
-                                GoTo SavejzdbAth
+                                GoTo SaveSjd
                             Else
-                                Return sy
+                                Return Nothing
                             End If
                         End If
                         SaveErr = Err.GetException()
@@ -803,15 +796,15 @@ SavejzdbAth:
                     Path0 = Strings.Left(Bh1Pdf(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then
-LoopSplds:
+LoopFcfht:
                         On Error Resume Next
                         FileCopy(Path0 & Tmpr, QjPath & "\" & QjName & "_FCFHT.pdf") '房产房屋
                         If Err.Number = 61 Then
                             MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
-                                GoTo LoopSplds
+                                GoTo LoopFcfht
                             Else
-                                Return sy
+                                Return Nothing
                             End If
                         End If
                         SaveErr = Err.GetException()
@@ -819,7 +812,7 @@ LoopSplds:
                         If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
-                        FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_FCFHT(空白).pdf")
+                        FileCopy(exeFolder & "\Blank.pdf", QjPath & "\" & QjName & "_FCFHT(空白).pdf")
                         On Error GoTo 0
                     End If
 
@@ -831,13 +824,13 @@ LoopSplds:
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
                     If Tmpr <> "" Then
 
-                        Mydoc = New Aspose.Pdf.Document(xVld & "\Blank.pdf")
+                        Mydoc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                         imgStamp = New Aspose.Pdf.ImageStamp(Path0 & Tmpr)
                         Page = Mydoc.Pages.Insert(1)
                         Page.SetPageSize(ww, hh)
 
-                        hh2 = imgStamp.Width
-                        ww2 = imgStamp.Height
+                        imageWidth = imgStamp.Width
+                        imageHeight = imgStamp.Height
                         Mydoc.Pages(1).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                         imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                         imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -845,7 +838,7 @@ LoopSplds:
                         imgStamp.Background = False
                         imgStamp.setStampId(1)
 
-                        If hh2 > ww2 Then
+                        If imageWidth > imageHeight Then
                             imgStamp.Width = hh
                             imgStamp.Height = ww
 
@@ -856,15 +849,15 @@ LoopSplds:
                         End If
                         Mydoc.Pages(1).AddStamp(imgStamp)
                         Mydoc.Pages.Delete(Mydoc.Pages.Count)
-SavejzdbAend:
+SaveQy:
                         On Error Resume Next
                         Mydoc.Save(QjPath & "\" & QjName & "_QY.pdf")
                         If Err.Number = 61 Then
                             MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
-                                GoTo SavejzdbAend
+                                GoTo SaveQy
                             Else
-                                Return sy
+                                Return Nothing
                             End If
                         End If
                         SaveErr = Err.GetException()
@@ -872,7 +865,7 @@ SavejzdbAend:
                         If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
-                        FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_QY(空白).pdf")
+                        FileCopy(exeFolder & "\Blank.pdf", QjPath & "\" & QjName & "_QY(空白).pdf")
                         On Error GoTo 0
                     End If
 
@@ -884,13 +877,13 @@ SavejzdbAend:
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
                     If Tmpr <> "" Then
 
-                        Mydoc = New Aspose.Pdf.Document(xVld & "\Blank.pdf")
+                        Mydoc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                         imgStamp = New Aspose.Pdf.ImageStamp(Path0 & Tmpr)
                         Page = Mydoc.Pages.Insert(1)
                         Page.SetPageSize(ww, hh)
 
-                        hh2 = imgStamp.Width
-                        ww2 = imgStamp.Height
+                        imageWidth = imgStamp.Width
+                        imageHeight = imgStamp.Height
                         Mydoc.Pages(1).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                         imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                         imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -898,7 +891,7 @@ SavejzdbAend:
                         imgStamp.Background = False
                         imgStamp.setStampId(1)
 
-                        If hh2 > ww2 Then
+                        If imageWidth > imageHeight Then
                             imgStamp.Width = hh
                             imgStamp.Height = ww
 
@@ -909,15 +902,15 @@ SavejzdbAend:
                         End If
                         Mydoc.Pages(1).AddStamp(imgStamp)
                         Mydoc.Pages.Delete(Mydoc.Pages.Count)
-SavejzdbAq:
+SaveZjwj:
                         On Error Resume Next
                         Mydoc.Save(QjPath & "\" & QjName & "_ZJWJ.pdf") '证件文件复印件
                         If Err.Number = 61 Then
                             MsgRet = MsgBox("输出目录所在磁盘空间不足，请释放空间后重试保存！", MsgBoxStyle.RetryCancel Or MsgBoxStyle.Critical, "消息")
                             If MsgRet = MsgBoxResult.Retry Then
-                                GoTo SavejzdbAq
+                                GoTo SaveZjwj
                             Else
-                                Return sy
+                                Return Nothing
                             End If
                         End If
                         SaveErr = Err.GetException()
@@ -925,7 +918,7 @@ SavejzdbAq:
                         If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
-                        FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_ZJWJ(空白).pdf")
+                        FileCopy(exeFolder & "\Blank.pdf", QjPath & "\" & QjName & "_ZJWJ(空白).pdf")
                         On Error GoTo 0
                     End If
 
@@ -941,7 +934,7 @@ LoopBdct:
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo LoopBdct
                             Else
-                                Return sy
+                                Return Nothing
                             End If
                         End If
                         SaveErr = Err.GetException()
@@ -949,7 +942,7 @@ LoopBdct:
                         If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
-                        FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_ZDT(空白).pdf")
+                        FileCopy(exeFolder & "\Blank.pdf", QjPath & "\" & QjName & "_ZDT(空白).pdf")
                         On Error GoTo 0
                     End If
 
@@ -967,7 +960,7 @@ LoopFwsjxsy:
                             If MsgRet = MsgBoxResult.Retry Then
                                 GoTo LoopFwsjxsy
                             Else
-                                Return sy
+                                Return Nothing
                             End If
                         End If
                         SaveErr = Err.GetException()
@@ -975,7 +968,7 @@ LoopFwsjxsy:
                         If SaveErr IsNot Nothing Then Throw SaveErr
                     Else
                         On Error Resume Next
-                        FileCopy(xVld & "\Blank.pdf", QjPath & "\" & QjName & "_FWQSJXSYT(空白).pdf")
+                        FileCopy(exeFolder & "\Blank.pdf", QjPath & "\" & QjName & "_FWQSJXSYT(空白).pdf")
                         On Error GoTo 0
                     End If
 
@@ -1045,7 +1038,6 @@ LoopFwsjxsy:
                     Me.Text = Me.Tag & "：" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
                     Application.DoEvents()
-100:
                     QjPath = bh1(FileIndex)
                     Dim ADoc As Aspose.Words.Document = New Aspose.Words.Document(QjPath)
                     QjName = IO.Path.GetFileNameWithoutExtension(QjPath)
@@ -1078,7 +1070,7 @@ LoopdcbA:
                         If MsgRet = MsgBoxResult.Retry Then
                             GoTo LoopdcbA
                         Else
-                            Return sy
+                            Return Nothing
                         End If
                     End If
                     SaveErr = Err.GetException()
@@ -1100,8 +1092,8 @@ LoopdcbA:
                         QjPath2 = IO.Path.GetFileNameWithoutExtension(bh6(codex))
                         If InStr(QjPath2, QjName & "_") Or (QjPath2 = QjName) Then
                             imgStamp = New Aspose.Pdf.ImageStamp(bh6(codex))
-                            hh2 = imgStamp.Width
-                            ww2 = imgStamp.Height
+                            imageWidth = imgStamp.Width
+                            imageHeight = imgStamp.Height
                             Mydoc.Pages(4 + bh2kb).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                             imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                             imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -1109,7 +1101,7 @@ LoopdcbA:
                             imgStamp.Background = False
                             imgStamp.setStampId(Mydoc.Pages.Count)
 
-                            If hh2 > ww2 Then
+                            If imageWidth > imageHeight Then
                                 imgStamp.Width = hh
                                 imgStamp.Height = ww
 
@@ -1128,8 +1120,8 @@ LoopdcbA:
                                     imgStamp = New Aspose.Pdf.ImageStamp(bh7(codex2))
                                     Page = Mydoc.Pages.Insert(5 + bh2kb)
                                     Page.SetPageSize(ww, hh)
-                                    hh2 = imgStamp.Width
-                                    ww2 = imgStamp.Height
+                                    imageWidth = imgStamp.Width
+                                    imageHeight = imgStamp.Height
                                     Mydoc.Pages(5 + bh2kb).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                                     imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                                     imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -1137,7 +1129,7 @@ LoopdcbA:
                                     imgStamp.Background = False
                                     imgStamp.setStampId(Mydoc.Pages.Count)
 
-                                    If hh2 > ww2 Then
+                                    If imageWidth > imageHeight Then
                                         imgStamp.Width = hh
                                         imgStamp.Height = ww
 
@@ -1155,8 +1147,8 @@ LoopdcbA:
                                             Page = Mydoc.Pages.Insert(7 + bh2kb)
                                             Page.SetPageSize(ww, hh)
 
-                                            hh2 = imgStamp.Width
-                                            ww2 = imgStamp.Height
+                                            imageWidth = imgStamp.Width
+                                            imageHeight = imgStamp.Height
                                             Mydoc.Pages(7 + bh2kb).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                                             imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                                             imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -1164,7 +1156,7 @@ LoopdcbA:
                                             imgStamp.Background = False
                                             imgStamp.setStampId(Mydoc.Pages.Count)
 
-                                            If hh2 > ww2 Then
+                                            If imageWidth > imageHeight Then
                                                 imgStamp.Width = hh
                                                 imgStamp.Height = ww
 
@@ -1182,8 +1174,8 @@ LoopdcbA:
                                                     Page = Mydoc.Pages.Insert(10 + bh2kb)
                                                     Page.SetPageSize(ww, hh)
 
-                                                    hh2 = imgStamp.Width
-                                                    ww2 = imgStamp.Height
+                                                    imageWidth = imgStamp.Width
+                                                    imageHeight = imgStamp.Height
                                                     Mydoc.Pages(10 + bh2kb).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                                                     imgStamp.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                                                     imgStamp.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -1191,7 +1183,7 @@ LoopdcbA:
                                                     imgStamp.Background = False
                                                     imgStamp.setStampId(Mydoc.Pages.Count)
 
-                                                    If hh2 > ww2 Then
+                                                    If imageWidth > imageHeight Then
                                                         imgStamp.Width = hh
                                                         imgStamp.Height = ww
 
@@ -1254,7 +1246,7 @@ LoopSjsf:
                         If InStr(QjPath2, QjName & "_") Or (QjPath2 = QjName) Then
                             ' Here the image goes directly onto the single Blank.pdf page, so
                             ' there is no base page to delete afterwards.
-                            Mydoc = New Aspose.Pdf.Document(xVld & "\Blank.pdf")
+                            Mydoc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                             imgObj = New Aspose.Pdf.ImageStamp(bh4(codex))
                             If imgObj Is Nothing Then
                                 Exit For
@@ -1262,8 +1254,8 @@ LoopSjsf:
                             Page = Mydoc.Pages(1)
                             Page.SetPageSize(ww, hh)
 
-                            hh2 = imgObj.Width
-                            ww2 = imgObj.Height
+                            imageWidth = imgObj.Width
+                            imageHeight = imgObj.Height
                             Mydoc.Pages(1).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                             imgObj.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                             imgObj.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -1271,7 +1263,7 @@ LoopSjsf:
                             imgObj.Background = False
                             imgObj.setStampId(Mydoc.Pages.Count)
 
-                            If hh2 > ww2 Then
+                            If imageWidth > imageHeight Then
                                 imgObj.Width = hh
                                 imgObj.Height = ww
 
@@ -1311,7 +1303,7 @@ LoopSjsf:
                         QjPath2 = RegularExpressions.Regex.Replace(QjPath2, "([0-9a-zA-Z]+).+", "$1")
                         If InStr(QjPath2, QjName) Or (QjName = QjPath2) Then
                             bh2img1 = System.IO.Directory.GetFiles(bh8(codex))
-                            Doc = New Aspose.Pdf.Document(xVld & "\Blank.pdf")
+                            Doc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                             For codex3 = 0 To bh2img1.GetUpperBound(0)
                                 Application.DoEvents()
                                 imgObj = New Aspose.Pdf.ImageStamp(bh2img1(codex3))
@@ -1319,8 +1311,8 @@ LoopSjsf:
                                     Page = Doc.pages.insert(codex2)
                                     Page.SetPageSize(ww, hh)
 
-                                    hh2 = imgObj.Width
-                                    ww2 = imgObj.Height
+                                    imageWidth = imgObj.Width
+                                    imageHeight = imgObj.Height
 
                                     Doc.Pages(codex2).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                                     imgObj.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
@@ -1329,7 +1321,7 @@ LoopSjsf:
                                     imgObj.Background = False
                                     imgObj.setStampId(codex2)
 
-                                    If hh2 > ww2 Then
+                                    If imageWidth > imageHeight Then
                                         imgObj.Width = hh
                                         imgObj.Height = ww
                                         imgObj.Rotate = Aspose.Pdf.Rotation.on270
@@ -1359,13 +1351,13 @@ LoopSjsf:
                         Application.DoEvents()
                         QjPath2 = IO.Path.GetFileNameWithoutExtension(bh11(codex))
                         If InStr(QjPath2, QjName & "_") Or (QjName = QjPath2) Then
-                            Doc = New Aspose.Pdf.Document(xVld & "\Blank.pdf")
+                            Doc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                             imgObj = New Aspose.Pdf.ImageStamp(bh11(codex))
                             Page = Doc.Pages(Doc.Pages.Count)
                             Page.SetPageSize(ww, hh)
 
-                            hh2 = imgObj.Width
-                            ww2 = imgObj.Height
+                            imageWidth = imgObj.Width
+                            imageHeight = imgObj.Height
                             Doc.Pages(Doc.Pages.Count).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                             imgObj.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                             imgObj.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -1373,7 +1365,7 @@ LoopSjsf:
                             imgObj.Background = False
                             imgObj.setStampId(Doc.Pages.Count)
 
-                            If hh2 > ww2 Then
+                            If imageWidth > imageHeight Then
                                 imgObj.Width = hh
                                 imgObj.Height = ww
 
@@ -1395,8 +1387,8 @@ LoopSjsf:
                                     Page = Doc.Pages.insert(1)
                                     Page.SetPageSize(ww, hh)
 
-                                    hh2 = imgObj.Width
-                                    ww2 = imgObj.Height
+                                    imageWidth = imgObj.Width
+                                    imageHeight = imgObj.Height
                                     Doc.Pages(1).PageInfo.Margin = New Aspose.Pdf.MarginInfo(0, 0, 0, 0)
                                     imgObj.HorizontalAlignment = Aspose.Pdf.HorizontalAlignment.Center
                                     imgObj.VerticalAlignment = Aspose.Pdf.VerticalAlignment.Center
@@ -1404,7 +1396,7 @@ LoopSjsf:
                                     imgObj.Background = False
                                     imgObj.setStampId(Doc.Pages.Count)
 
-                                    If hh2 > ww2 Then
+                                    If imageWidth > imageHeight Then
                                         imgObj.Width = hh
                                         imgObj.Height = ww
 
@@ -1430,7 +1422,7 @@ LoopSjsf:
             Application.DoEvents()
 
         Next
-        Return sy
+        Return Nothing
     End Function
 
 #End Region
