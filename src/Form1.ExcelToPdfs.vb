@@ -25,7 +25,6 @@ Partial Public Class Form1
         Dim pdfsPath As String
         Dim imageHeight As Integer
         Dim imageWidth As Integer
-        Dim funIm As Aspose.Pdf.Stamp
         Dim one As Aspose.Pdf.Document
         Dim pageHeight As Integer
         Dim pageWidth As Integer
@@ -34,8 +33,6 @@ Partial Public Class Form1
         Dim cptran As Integer = 0
         Dim exoption As Aspose.Cells.PdfSaveOptions
         Dim wb1 As Aspose.Cells.Workbook
-        Dim sheetCollect As String
-        Dim willInsert As Integer
         Dim worksheet As Aspose.Cells.Worksheet
         Dim SaveErr As Exception
         Me.Tag = Me.Text

@@ -52,7 +52,6 @@ L0:
         Dim CurrentFileName As String
         Dim nb As Boolean, Num As String = "999999999"
         Dim SplitCount As Long
-        Dim CountHasDone As Boolean
         Dim UbSt As Long
         Dim sFilename As String
         Dim FileList As String = ""
@@ -170,7 +169,7 @@ L0:
 
     Private Function PopoAsc(ByVal m As Integer) As Boolean
         Dim n As Integer, i As Integer, tmp As String
-        Dim K As Boolean, b As Integer
+        Dim b As Integer
 
         For n = 1 To m - 1
             For i = 0 To m - n - 1
@@ -196,7 +195,6 @@ L0:
     End Function
 
     Private Function GetBaseNum(ByVal FileName As String, ByRef BaseName As String, ByRef Number As String) As Boolean
-        Dim ii As String = ""
         Dim jj As Boolean = False
         Dim kk As String
         kk = Microsoft.VisualBasic.Right(FileName, 1)
@@ -307,11 +305,10 @@ L0:
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        Dim ss As Long, s As Date
-        Dim DT As Date
-        ss = DateDiff(DateInterval.Second, StDate, Now)
-        s = DateAdd(DateInterval.Second, ss, CDate("00:00:00"))
-        LT.Text = s
+        Dim seconds As Long, elapsed As Date
+        seconds = DateDiff(DateInterval.Second, StDate, Now)
+        elapsed = DateAdd(DateInterval.Second, seconds, CDate("00:00:00"))
+        LT.Text = elapsed
     End Sub
 
     Private Sub ChMode2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChMode2.CheckedChanged
@@ -326,8 +323,6 @@ L0:
     End Sub
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim st As String
-        Dim kk As Boolean
         AppTitle = "ElvoVel"
         Dim tmpstr As String
         MyHard = EnumNetworkAdapters()

@@ -10,7 +10,6 @@ Partial Public Class Form1
         ' Any failing statement is skipped and the loop goes on; a line with no "|" leaves vkv(1)
         ' unset, so its replace is dropped without notice.
         On Error Resume Next
-        Dim WSh As Aspose.Cells.Worksheet = Wrk.Worksheets(0)
         Dim Fnd As New Aspose.Cells.FindOptions
         ' The key is matched as literal text, as Replace below substitutes it.
         Fnd.RegexKey = False
@@ -26,17 +25,17 @@ Partial Public Class Form1
         Dim Cll As Aspose.Cells.Cell = Nothing
         Dim vSV() As String = TReplace.Text.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.None)
         Dim vUp As Integer = vSV.GetUpperBound(0)
-        Dim sSheet As String = ""
+        Dim searchKey As String = ""
         Dim bFind As Boolean = False
         For I As Integer = 0 To vUp
             Dim sKV As String = vSV(I)
             Dim vkv() As String = sKV.Split("|")
-            sSheet = vkv(0)
+            searchKey = vkv(0)
             If (Not Wrk Is Nothing) Then
                 Cll = Nothing
                 Do
                     ' Passing the last found cell resumes after it; Nothing starts from the top.
-                    Cll = Wrk.Worksheets(0).Cells.Find(sSheet, Cll, Fnd)
+                    Cll = Wrk.Worksheets(0).Cells.Find(searchKey, Cll, Fnd)
                     If (Not Cll Is Nothing) Then
                         Dim ssvv As String = Cll.Value
                         ssvv = Replace(ssvv, vkv(0), vkv(1))
@@ -49,7 +48,7 @@ Partial Public Class Form1
             If (si >= 0) Then
                 Cll = Nothing
                 Do
-                    Cll = WrkExcel.Worksheets(si).Cells.Find(sSheet, Cll, Fnd)
+                    Cll = WrkExcel.Worksheets(si).Cells.Find(searchKey, Cll, Fnd)
                     If (Not Cll Is Nothing) Then
                         Dim ssvv As String = Cll.Value
                         ssvv = Replace(ssvv, vkv(0), vkv(1))

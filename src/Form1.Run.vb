@@ -81,8 +81,8 @@ Partial Public Class Form1
 
         GrpMain.Enabled = False
         ' Saves the current enabled state so it is restored afterwards rather than forced on.
-        Dim B2 As Boolean = ListBox1.Enabled
-        Dim B3 As Boolean = BAddFiles.Enabled
+        Dim listEnabled As Boolean = ListBox1.Enabled
+        Dim addFilesEnabled As Boolean = BAddFiles.Enabled
         BAddFiles.Enabled = False
         ListBox1.Enabled = False
 
@@ -107,8 +107,8 @@ Partial Public Class Form1
         CmbMode.Enabled = True
 
         GrpMain.Enabled = True
-        ListBox1.Enabled = B2
-        BAddFiles.Enabled = B3
+        ListBox1.Enabled = listEnabled
+        BAddFiles.Enabled = addFilesEnabled
 
         ChMode2.Enabled = True
 
@@ -349,10 +349,8 @@ Partial Public Class Form1
                             reportBook = New Workbook(reportFile)
                             surveyBook = New Workbook(surveyFile)
                             Dim insertAt As Integer = -1
-                            Dim surveyCount As Integer = surveyBook.Worksheets.Count
-                            For i As Integer = 0 To surveyCount - 1
-                                Dim surveySheetName As String = surveyBook.Worksheets(i).Name
-                                If surveySheetName = "界址标示表" Then
+                            For i As Integer = 0 To surveyBook.Worksheets.Count - 1
+                                If surveyBook.Worksheets(i).Name = "界址标示表" Then
                                     insertAt = i + 1
                                     Exit For
                                 End If
@@ -361,10 +359,8 @@ Partial Public Class Form1
                             ' directly after that sheet.
                             If insertAt > 0 Then
                                 Dim pointIndex As Integer = -1
-                                Dim reportCount As Integer = reportBook.Worksheets.Count
-                                For i As Integer = 0 To reportCount - 1
-                                    Dim reportSheetName As String = reportBook.Worksheets(i).Name
-                                    If reportSheetName = "界址点成果" Then
+                                For i As Integer = 0 To reportBook.Worksheets.Count - 1
+                                    If reportBook.Worksheets(i).Name = "界址点成果" Then
                                         pointIndex = i
                                         Exit For
                                     End If
@@ -373,11 +369,10 @@ Partial Public Class Form1
                                 ' repeat run inserts nothing again.
                                 If pointIndex >= 0 Then
                                     Dim pointSheet As Worksheet = reportBook.Worksheets(pointIndex)
-                                    Dim pointSheetName As String = reportBook.Worksheets(pointIndex).Name
-                                    surveyBook.Worksheets.Insert(insertAt, Aspose.Cells.SheetType.Worksheet, reportBook.Worksheets(pointIndex).Name)
+                                    surveyBook.Worksheets.Insert(insertAt, Aspose.Cells.SheetType.Worksheet, pointSheet.Name)
                                     ' The sheet is first inserted empty under the source name,
                                     ' then filled by Copy.
-                                    surveyBook.Worksheets(pointSheetName).Copy(pointSheet)
+                                    surveyBook.Worksheets(pointSheet.Name).Copy(pointSheet)
                                     ' The survey workbook is saved with the copy before the sheet
                                     ' is removed from the report. A failure in between leaves the
                                     ' sheet in both files rather than in neither.
@@ -397,10 +392,8 @@ Partial Public Class Form1
                                 If Dir(reportFile, FileAttribute.Normal) <> "" Then
                                     reportBook = New Workbook(reportFile)
                                     Dim removeAt As Integer = -1
-                                    Dim bookCount As Integer = reportBook.Worksheets.Count
-                                    For i As Integer = 0 To bookCount - 1
-                                        Dim otherSheetName As String = reportBook.Worksheets(i).Name
-                                        If otherSheetName = "界址点成果" Then
+                                    For i As Integer = 0 To reportBook.Worksheets.Count - 1
+                                        If reportBook.Worksheets(i).Name = "界址点成果" Then
                                             removeAt = i
                                             Exit For
                                         End If

@@ -722,7 +722,6 @@ SavebdcdjtopA:
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & "*.xlsx")
                     If Not Tmpr = "" Then
                         Dim wbtop As Aspose.Cells.Workbook = New Aspose.Cells.Workbook(Path0 & Tmpr)
-                        Dim wstop As Aspose.Cells.Worksheet = wbtop.Worksheets(0)
 SavejzdbA:
                         On Error Resume Next
                         wbtop.Save(QjPath & "\" & QjName & "_JZDB.pdf", Aspose.Cells.SaveFormat.Pdf)
