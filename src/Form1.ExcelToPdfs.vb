@@ -15,7 +15,7 @@ Partial Public Class Form1
         End If
         Dim ss() As String
         Dim wb As Aspose.Cells.Workbook
-        Dim flagExit As Boolean
+        Dim extraLevelTaken As Boolean
         Dim i As Long
         Dim j As Integer
         Dim ccc As Integer
@@ -30,7 +30,7 @@ Partial Public Class Form1
         Dim pageWidth As Integer
         Dim disitem As Integer
         Dim otherPdf As Aspose.Pdf.Document
-        Dim cptran As Integer = 0
+        Dim replaceIndex As Integer = 0
         Dim exoption As Aspose.Cells.PdfSaveOptions
         Dim wb1 As Aspose.Cells.Workbook
         Dim worksheet As Aspose.Cells.Worksheet
@@ -80,10 +80,10 @@ Partial Public Class Form1
                 ' folder.
                 If j2 > 4 Then j2 = 4
             End If
-            flagExit = False
+            extraLevelTaken = False
 ' If the first parcel folder lacks a TName subfolder but holds subfolders, it is treated as one
-' extra level. Its subfolders replace ss and the loop restarts at 0. flagExit allows this only
-' once per top-level folder; a later parcel without TName is skipped.
+' extra level. Its subfolders replace ss and the loop restarts at 0. extraLevelTaken allows this
+' only once per top-level folder; a later parcel without TName is skipped.
 getNext:
             For i = 0 To j2
                 If ChMul.Checked = True Then
@@ -111,7 +111,7 @@ getNext:
                     op2 = Strings.Left(TFile.Text, op - 1)
                     px2 = ss(i) & "\" & TName.Text & "\" & op2 & ".pdf"
                 End If
-                If flagExit = False And i = 0 Then
+                If extraLevelTaken = False And i = 0 Then
                     If Dir(sPath, FileAttribute.Directory) = "" And Directory.GetDirectories(ss(i)).Length > 0 Then
                         j = InStrRev(ss(i), Path.DirectorySeparatorChar)
                         Dim lastName As String
@@ -133,7 +133,7 @@ getNext:
                             op2 = Strings.Left(TFile.Text, op - 1)
                             px2 = ss(i) & "\" & TName.Text & "\" & op2 & ".pdf"
                         End If
-                        flagExit = True
+                        extraLevelTaken = True
                         GoTo getNext
                     End If
                 End If
@@ -154,7 +154,7 @@ getNext:
                 Dim onepdf As String
                 PdfsCollection = ""
                 onepdf = ""
-                Dim waitHere As Boolean = False
+                Dim saveBack As Boolean = False
                 For t1 = 0 To ShCount - 1
                     Dim sheetName As String
                     sheetName = wb.Worksheets(t1).Name
@@ -163,30 +163,30 @@ getNext:
                     wb1 = New Aspose.Cells.Workbook
                     exoption.OnePagePerSheet = True
                     worksheet = wb.Worksheets(t1)
-                    cptran = -1
+                    replaceIndex = -1
                     ' The sheet is copied into a fresh workbook so ReplaceSheet edits the copy
                     ' that becomes the PDF.
                     wb1.Worksheets(0).Copy(worksheet)
                     If ChReplace.Checked = True Then
-                        Dim xyz As Boolean = False
+                        Dim replaceOne As Boolean = False
                         ' A sheet is skipped when its name occurs anywhere in this list, so any
                         ' substring of the list is skipped too. The first four record sheets are
                         ' never passed to ReplaceSheet.
                         If InStr("首页 界址标示表 界址点成果 界址说明表 ", sheetName) = 0 Then
-                            cptran = t1
+                            replaceIndex = t1
                             If InStr("宅基地信息", sheetName) <> 0 Then
-                                xyz = True
+                                replaceOne = True
                             End If
-                            ReplaceSheet(wb1, xyz, wb, cptran, sFile)
+                            ReplaceSheet(wb1, replaceOne, wb, replaceIndex, sFile)
                             ' Only the last sheet passed to ReplaceSheet decides whether the
                             ' source workbook is written back.
-                            waitHere = cptran >= 0
+                            saveBack = replaceIndex >= 0
                         End If
                     End If
                     wb1.Save(onepdf, exoption)
                     PdfsCollection = PdfsCollection & onepdf & vbCrLf
                 Next
-                If waitHere = True Then
+                If saveBack = True Then
                     wb.Save(sFile)
                 End If
                 ' Merge order: sheets 0-2, signature images, sheet 3, parcel map, sheet 4, review
@@ -250,9 +250,9 @@ getNext:
                 If InStr(PdfsCollection, onepdf) = 0 Then Continue For
                 otherPdf = New Aspose.Pdf.Document(onepdf)
                 one.Pages.Insert(one.Pages.Count + 1, otherPdf.Pages)
-                Dim VackValue As String
-                VackValue = ""
-                Dim cadst2 As Boolean = False
+                Dim cadBase As String
+                cadBase = ""
+                Dim converterRunning As Boolean = False
                 ' Only the first file whose name contains 宗地图 is considered. A PDF is appended, a DWG/DXF
                 ' is converted first, and any other type adds no map.
                 For HcPdf = 0 To ccc - 1 Step 1
@@ -269,7 +269,7 @@ getNext:
                             j = InStrRev(gets1, ".")
                             ' Left keeps the dot, so "D:\p\宗地图.dwg" becomes "D:\p\宗地图." and the
                             ' converter output and the file read back are both "D:\p\宗地图..pdf".
-                            VackValue = Strings.Left(gets1, j)
+                            cadBase = Strings.Left(gets1, j)
                             ' A failed copy of the converter is passed over; the guard ends after it.
                             If Dir(AppPath & "\CAD2Pdf\DCCAD2Pdf.exe", FileAttribute.Normal) = "" Then
                                 ' 判断文件是否存在
@@ -279,14 +279,14 @@ getNext:
                             End If
                             ' Show command 0 runs the converter hidden, with CAD2Pdf as its
                             ' working folder. Output path and input path are each quoted.
-                            ShellExecute(IntPtr.Zero, "open", "DCCAD2Pdf.exe", " /r /e /f 105" & " /d " & """" & VackValue & ".pdf" & """" & " """ & gets1 & """", AppPath & "\CAD2Pdf", 0)
+                            ShellExecute(IntPtr.Zero, "open", "DCCAD2Pdf.exe", " /r /e /f 105" & " /d " & """" & cadBase & ".pdf" & """" & " """ & gets1 & """", AppPath & "\CAD2Pdf", 0)
                             ' Polls until CheckApplicationIsRunMe no longer finds the converter.
                             ' DoEvents keeps the form responsive meanwhile.
                             Do
-                                cadst2 = CheckApplicationIsRunMe("DCCAD2Pdf.exe", False)
+                                converterRunning = CheckApplicationIsRunMe("DCCAD2Pdf.exe", False)
                                 Application.DoEvents()
-                            Loop Until cadst2 = False
-                            otherPdf = New Aspose.Pdf.Document(VackValue & ".pdf")
+                            Loop Until converterRunning = False
+                            otherPdf = New Aspose.Pdf.Document(cadBase & ".pdf")
                             one.Pages.Insert(one.Pages.Count + 1, otherPdf.Pages)
                             Exit For
                         Else
@@ -406,21 +406,21 @@ SavePdf:
                             End If
                             wb = New Aspose.Cells.Workbook(sFile)
                             ShCount = wb.Worksheets.Count
-                            waitHere = False
+                            saveBack = False
                             For t1 = 0 To ShCount - 1
                                 Dim sheetName As String
                                 sheetName = wb.Worksheets(t1).Name
-                                Dim xyz As Boolean = False
+                                Dim replaceOne As Boolean = False
                                 If InStr("首页 界址标示表 界址点成果 界址说明表 ", sheetName) = 0 Then
                                     If InStr("宅基地信息", sheetName) <> 0 Then
-                                        xyz = True
+                                        replaceOne = True
                                     End If
-                                    ReplaceSheet(Nothing, xyz, wb, t1, sFile)
-                                    waitHere = True
+                                    ReplaceSheet(Nothing, replaceOne, wb, t1, sFile)
+                                    saveBack = True
                                     Application.DoEvents()
                                 End If
                             Next
-                            If waitHere = True Then
+                            If saveBack = True Then
                                 wb.Save(sFile)
                             End If
                         Next
