@@ -167,7 +167,7 @@ L0:
         End If
     End Function
 
-    Private Function PopoAsc(ByVal m As Integer) As Boolean
+    Private Function BubbleSortAsc(ByVal m As Integer) As Boolean
         Dim n As Integer, i As Integer, tmp As String
         Dim b As Integer
 
@@ -178,7 +178,7 @@ L0:
                     For b = 0 To 1
                         On Error Resume Next
                         tmp = Bobo(i, b)
-                        PopoAsc = True
+                        BubbleSortAsc = True
                         On Error Resume Next
                         Bobo(i, b) = Bobo(i + 1, b)
                         On Error Resume Next
@@ -238,7 +238,7 @@ L0:
                 Bobo(i, 1) = SortArr(i, 1)
                 Application.DoEvents()
             Next
-            PopoAsc(SplitCount)
+            BubbleSortAsc(SplitCount)
         End If
         On Error Resume Next
         Kill(PdfName)

@@ -20,9 +20,9 @@ Partial Public Class Form1
     Public Function SearchFile(folder As String, Optional ByVal PdfMerge As Boolean = False) As Object
         Dim QjIndex As Integer
         Dim QjPath As String, QjName As String
-        Dim Tmp() As String, Tmp2() As String
+        Dim reviewFiles() As String, legalRepFiles() As String
         Dim Bh2() As String
-        Dim SfYd As Boolean
+        Dim twoBoundaryTables As Boolean
         Dim bh2kb As Integer = 0
         Dim TmpIndex As Integer
         Dim qjtmp As String
@@ -32,10 +32,10 @@ Partial Public Class Form1
         Dim ww As Integer, hh As Integer, imageWidth As Integer, imageHeight As Integer
         Dim QjZm As String
         Dim QjPath2 As String
-        Dim SfTh As Boolean
+        Dim pagesAdded As Boolean
         Dim TeVld As Boolean
-        Dim SfFwDcb As Boolean, SfGyFMD As Boolean, SfJzsm As Boolean
-        Dim SfSfb As Boolean
+        Dim hasHouseSurvey As Boolean, hasSharedArea As Boolean, hasBoundaryNote As Boolean
+        Dim applicationConverted As Boolean
         Dim BFCom As Boolean
         Dim MsgRet As Integer
         Dim SaveErr As Exception
@@ -70,7 +70,7 @@ Partial Public Class Form1
         End If
 
         For bhIndex = 0 To TmpIndex
-            SfSfb = False
+            applicationConverted = False
             If ShutMe Then Return Nothing
             Dim wrongShapeWarned As Boolean
             Dim DbFolder() As String = System.IO.Directory.GetDirectories(Bh2(bhIndex))
@@ -95,13 +95,13 @@ Partial Public Class Form1
 
             ElseIf ChMode2.Checked Then
                 Dim CurBh As String
-                Dim bh2img1() As String, Tmp41() As String, bh2img() As String
+                Dim bh2img1() As String, sealFiles() As String, bh2img() As String
                 CurBh = ""
                 bh2img1 = System.IO.Directory.GetFiles(DbFolder(3))
-                Tmp41 = System.IO.Directory.GetFiles(DbFolder(11))
+                sealFiles = System.IO.Directory.GetFiles(DbFolder(11))
                 bh2img = System.IO.Directory.GetFiles(DbFolder(12))
-                Tmp = System.IO.Directory.GetFiles(DbFolder(13))
-                Tmp2 = System.IO.Directory.GetFiles(DbFolder(9))
+                reviewFiles = System.IO.Directory.GetFiles(DbFolder(13))
+                legalRepFiles = System.IO.Directory.GetFiles(DbFolder(9))
 
                 Dim Bh11() As String
                 Bh11 = System.IO.Directory.GetDirectories(DbFolder(14))
@@ -301,7 +301,7 @@ Partial Public Class Form1
                 End If
 
                 For FileIndex = 0 To FileMax
-                    SfFwDcb = False
+                    hasHouseSurvey = False
                     If ShutMe Then
                         Exit For
                     End If
@@ -326,9 +326,9 @@ Partial Public Class Form1
                     Dim Mydoc2 As Aspose.Pdf.Document
 
                     Dim strBody As String = ADoc.Document.Range.Text
-                    SfFwDcb = (InStr(strBody, "房屋基本信息调查表") <> 0)
-                    SfGyFMD = (InStr(strBody, "共有/共用宗地面积分摊表") <> 0)
-                    SfJzsm = (InStr(strBody, "界址说明表") <> 0)
+                    hasHouseSurvey = (InStr(strBody, "房屋基本信息调查表") <> 0)
+                    hasSharedArea = (InStr(strBody, "共有/共用宗地面积分摊表") <> 0)
+                    hasBoundaryNote = (InStr(strBody, "界址说明表") <> 0)
                     ' InStr gives the position of 使. Adding 4 skips the three characters of 使用权
                     ' and one separator, then the text is cut at Chr(7), Word's end-of-cell mark
                     ' in Range.Text. If no Chr(7) appears within 100 characters, Left receives -1.
@@ -341,10 +341,10 @@ Partial Public Class Form1
                     QjIndex = InStr(strBody, "界址标示表")
                     Dim QjIndex2 As Integer
                     QjIndex2 = InStrRev(strBody, "界址标示表")
-                    ' SfYd is True when 界址标示表 occurs more than once. bh2kb then shifts every fixed
-                    ' page slot down by one.
-                    SfYd = (QjIndex <> QjIndex2)
-                    If SfYd Then
+                    ' twoBoundaryTables is True when 界址标示表 occurs more than once. bh2kb then shifts
+                    ' every fixed page slot down by one.
+                    twoBoundaryTables = (QjIndex <> QjIndex2)
+                    If twoBoundaryTables Then
                         bh2kb = 1
                     Else
                         bh2kb = 0
@@ -388,7 +388,7 @@ SavedocTop:
                     ' _FWDCB.pdf. The page is inserted before the single page of Blank.pdf, and
                     ' that blank, now page 2, is deleted. The survey PDF is then re-saved without
                     ' the moved page.
-                    If SfFwDcb Then
+                    If hasHouseSurvey Then
                         Dim Mydocc As Aspose.Pdf.Document
                         Mydocc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                         Page = Mydoc.Pages(Mydoc.Pages.Count)
@@ -410,10 +410,10 @@ SavedocTop:
                     hh = Mydoc.PageInfo.Height
                     ' Path0 is the directory of the first file in DbFolder(11), including its
                     ' trailing backslash. The image is picked by exact name: QjName.jpg first,
-                    ' then QjName.jpeg. DbFolder(11) must contain at least one file, or Tmp41(0)
+                    ' then QjName.jpeg. DbFolder(11) must contain at least one file, or sealFiles(0)
                     ' is out of range.
-                    QjIndex = InStrRev(Tmp41(0), IO.Path.DirectorySeparatorChar)
-                    Dim Path0 As String = Strings.Left(Tmp41(0), QjIndex)
+                    QjIndex = InStrRev(sealFiles(0), IO.Path.DirectorySeparatorChar)
+                    Dim Path0 As String = Strings.Left(sealFiles(0), QjIndex)
                     Dim Tmpr As String = ""
                     Tmpr = Dir(Path0 & QjName & ".jpg")
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
@@ -457,7 +457,7 @@ SavedocTop:
                         ' then moves past all its pages so later inserts follow it.
                         Mydoc.Pages.Insert(codex, Page)
                         codex = codex + Mydoc2.Pages.Count
-                        If dtDoc And Not SfJzsm Then  '共有文档木有界址说明表，当有共有信息时，顶替界址说明表所在页
+                        If dtDoc And Not hasBoundaryNote Then  '共有文档木有界址说明表，当有共有信息时，顶替界址说明表所在页
                             ' The 说明 document is inserted only when the DbFolder(12) PDF was
                             ' found. Otherwise the form has no substitute page.
                             If Not (DocSay Is Nothing) Then
@@ -475,8 +475,8 @@ SavedocTop:
                         codex = codex + 1
                     End If
 
-                    QjIndex = InStrRev(Tmp(0), IO.Path.DirectorySeparatorChar)
-                    Path0 = Strings.Left(Tmp(0), QjIndex)
+                    QjIndex = InStrRev(reviewFiles(0), IO.Path.DirectorySeparatorChar)
+                    Path0 = Strings.Left(reviewFiles(0), QjIndex)
                     Tmpr = Dir(Path0 & QjName & ".jpg")
                     If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
 
@@ -541,15 +541,15 @@ SavedocBottom:
                     ' placeholder.
                     Mydoc = New Aspose.Pdf.Document(exeFolder & "\Blank.pdf")
                     Dim fBdj As Integer = 0
-                    fBdj = Tmp2.GetUpperBound(0)
+                    fBdj = legalRepFiles.GetUpperBound(0)
                     codex = 1
 
-                    SfTh = False
+                    pagesAdded = False
 
                     Me.Text = Me.Tag & "：3/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
 
                     For QjIndex2 = 0 To fBdj
-                        Tmpr = Tmp2(QjIndex2)
+                        Tmpr = legalRepFiles(QjIndex2)
                         ' The match is a substring of the file name, so a longer number that
                         ' contains QjName also matches; for example, QjName "1001" matches
                         ' "11001.jpg".
@@ -578,7 +578,7 @@ SavedocBottom:
                             End If
                             Mydoc.Pages(codex).AddStamp(imgStamp)
                             codex += 1
-                            SfTh = True
+                            pagesAdded = True
                         End If
                         Application.DoEvents()
                     Next
@@ -596,12 +596,12 @@ SavedocBottom:
                             Page = Mydoc2.Pages
                             Mydoc.Pages.Insert(codex, Page)
                             codex += Mydoc2.Pages.Count
-                            SfTh = True
+                            pagesAdded = True
                         End If
                         Application.DoEvents()
                     Next
                     Err.Clear()
-                    If SfTh Then
+                    If pagesAdded Then
                         Mydoc.Pages.Delete(Mydoc.Pages.Count)
                     End If
 SaveZjrzmzl:
@@ -648,15 +648,15 @@ LoopDdjs:
                     End If
 
                     ' TmpDoc.pdf is generated from DbFolder(0) once per case folder and then
-                    ' shared by every parcel in that folder. SfSfb is reset at the top of each
+                    ' shared by every parcel in that folder. applicationConverted is reset at the top of each
                     ' case folder so the next folder converts its own document.
-                    If Not SfSfb Then
+                    If Not applicationConverted Then
                         Dim tmpstr As String = ""
                         tmpstr = Dir(DbFolder(0) & "\*.doc")
                         If tmpstr = "" Then tmpstr = Dir(DbFolder(0) & "\*.docx")
                         ADoc = New Aspose.Words.Document(DbFolder(0) & "\" & tmpstr)
                         ADoc.Save(LOut.Text & "\TmpDoc.pdf", Aspose.Words.SaveFormat.Pdf)
-                        SfSfb = True
+                        applicationConverted = True
                     End If
 
                     Me.Text = Me.Tag & "：5/12;" & FileIndex + 1 & "/" & FileMax + 1 & "之" & bhIndex + 1 & "/" & TmpIndex + 1
@@ -1053,8 +1053,8 @@ LoopFwsjxsy:
                     QjIndex = InStr(strBody, "界址标示表")
                     Dim QjIndex2 As Integer
                     QjIndex2 = InStrRev(strBody, "界址标示表")
-                    SfYd = (QjIndex <> QjIndex2)
-                    If SfYd Then
+                    twoBoundaryTables = (QjIndex <> QjIndex2)
+                    If twoBoundaryTables Then
                         bh2kb = 1
                     Else
                         bh2kb = 0
