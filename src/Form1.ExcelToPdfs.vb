@@ -105,11 +105,11 @@ getNext:
                 ' In-site mode saves beside the workbook, named after TFile without extension.
                 ' "表.xls" gives "表.pdf". TFile must contain a dot.
                 If ChInSite.Checked = True Then
-                    Dim op As Integer
-                    op = InStrRev(TFile.Text, ".")
-                    Dim op2 As String
-                    op2 = Strings.Left(TFile.Text, op - 1)
-                    px2 = ss(i) & "\" & TName.Text & "\" & op2 & ".pdf"
+                    Dim dotAt As Integer
+                    dotAt = InStrRev(TFile.Text, ".")
+                    Dim baseName As String
+                    baseName = Strings.Left(TFile.Text, dotAt - 1)
+                    px2 = ss(i) & "\" & TName.Text & "\" & baseName & ".pdf"
                 End If
                 If extraLevelTaken = False And i = 0 Then
                     If Dir(sPath, FileAttribute.Directory) = "" And Directory.GetDirectories(ss(i)).Length > 0 Then
@@ -127,11 +127,11 @@ getNext:
                         j = InStrRev(ss(i), Path.DirectorySeparatorChar)
                         px2 = px & Mid(ss(i), j) & ".pdf"
                         If ChInSite.Checked = True Then
-                            Dim op As Integer
-                            op = InStrRev(TFile.Text, ".")
-                            Dim op2 As String
-                            op2 = Strings.Left(TFile.Text, op - 1)
-                            px2 = ss(i) & "\" & TName.Text & "\" & op2 & ".pdf"
+                            Dim dotAt As Integer
+                            dotAt = InStrRev(TFile.Text, ".")
+                            Dim baseName As String
+                            baseName = Strings.Left(TFile.Text, dotAt - 1)
+                            px2 = ss(i) & "\" & TName.Text & "\" & baseName & ".pdf"
                         End If
                         extraLevelTaken = True
                         GoTo getNext
