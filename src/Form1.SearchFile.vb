@@ -1207,12 +1207,14 @@ LoopdcbA:
                         End If
                     Next
 LoopSjsf:
-                    ' Page 8+bh2kb is always removed. Page 9+bh2kb is removed only when at least
-                    ' 10+bh2kb pages remain, so with bh2kb 0 a 9-page result loses only page 8.
+                    ' Page 8+bh2kb is removed when there is one. Page 9+bh2kb is removed only when at
+                    ' least 10+bh2kb pages remain, so with bh2kb 0 a 9-page result loses only page 8.
+                    On Error Resume Next
                     Mydoc.Pages.Delete(8 + bh2kb)
                     If Mydoc.Pages.Count >= 10 + bh2kb Then
                         Mydoc.Pages.Delete(9 + bh2kb)
                     End If
+                    On Error GoTo 0
                     Mydoc.Save(QjPath & "\" & QjName & "_BDCQJDCB.pdf")
                     Mydoc = Nothing
 

@@ -27,11 +27,20 @@ Public Class BundleTests
             MakeJpeg(Path.Combine(sub12("身份证"), name & "_张" & Right(name, 1), "b.jpg"), 40, 60)
             MakeJpeg(Path.Combine(sub12("身份证证明"), name & ".jpg"), 40, 60)
         Next
+        ' A second case folder holds one form alone, its other subfolders empty.
+        Dim lone As String = Path.Combine(input, "乙组")
+        For Each folder As String In Directory.GetDirectories(caseFolder)
+            Directory.CreateDirectory(Path.Combine(lone, "乙组" & Path.GetFileName(folder).Substring(2)))
+        Next
+        MakeDocx(Path.Combine(lone, "乙组-不动产权籍调查表", "510101009.docx"), Pages("|使用权|王九|权利人类型|个人|" & vbLf & "510101009", 6))
         Dim output As String = NewFolder("out")
         Dim f As Form1 = OpenClass(0, output)
         Dim seen As List(Of String) = Run(f, input)
         Assert.That(seen.Last(), Does.Contain("地籍资料整理合并完毕"))
-        Dim made() As String = Directory.GetDirectories(Path.Combine(output, "村一_Pdf"))
+        ' The short form keeps all its pages, with the blank slot after page 3.
+        Dim loneTexts As List(Of String) = PageTexts(Path.Combine(output, "村一_Pdf", "510101009_王九", "510101009_BDCQJDCB.pdf"))
+        Assert.That(loneTexts.Skip(1), Iz.EqualTo({"第2页", "第3页", "", "第4页", "第5页", "第6页"}))
+        Dim made() As String = Directory.GetDirectories(Path.Combine(output, "村一_Pdf"), "*_张*")
         Assert.That(made.Length, Iz.EqualTo(2), "two forms each without a licence")
         Dim bundle As String = made(0)
         Dim Q As String = Path.GetFileName(bundle).Split("_"c)(0)
