@@ -410,13 +410,15 @@ SavedocTop:
                     hh = Mydoc.PageInfo.Height
                     ' Path0 is the directory of the first file in DbFolder(11), including its
                     ' trailing backslash. The image is picked by exact name: QjName.jpg first,
-                    ' then QjName.jpeg. DbFolder(11) must contain at least one file, or sealFiles(0)
-                    ' is out of range.
-                    QjIndex = InStrRev(sealFiles(0), IO.Path.DirectorySeparatorChar)
-                    Dim Path0 As String = Strings.Left(sealFiles(0), QjIndex)
+                    ' then QjName.jpeg. An empty DbFolder(11), (12) or (13) gives no page.
+                    Dim Path0 As String = ""
                     Dim Tmpr As String = ""
-                    Tmpr = Dir(Path0 & QjName & ".jpg")
-                    If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
+                    If sealFiles.Length > 0 Then
+                        QjIndex = InStrRev(sealFiles(0), IO.Path.DirectorySeparatorChar)
+                        Path0 = Strings.Left(sealFiles(0), QjIndex)
+                        Tmpr = Dir(Path0 & QjName & ".jpg")
+                        If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
+                    End If
                     Dim imgStamp As Object = Nothing
                     If Tmpr <> "" Then
                         imgStamp = New Aspose.Pdf.ImageStamp(Path0 & Tmpr)
@@ -447,9 +449,12 @@ SavedocTop:
                         codex += 1
                     End If
 
-                    QjIndex = InStrRev(bh2img(0), IO.Path.DirectorySeparatorChar)
-                    Path0 = Strings.Left(bh2img(0), QjIndex)
-                    Tmpr = Dir(Path0 & QjName & ".pdf")
+                    Tmpr = ""
+                    If bh2img.Length > 0 Then
+                        QjIndex = InStrRev(bh2img(0), IO.Path.DirectorySeparatorChar)
+                        Path0 = Strings.Left(bh2img(0), QjIndex)
+                        Tmpr = Dir(Path0 & QjName & ".pdf")
+                    End If
                     If Tmpr <> "" Then
                         Mydoc2 = New Aspose.Pdf.Document(Path0 & Tmpr)
                         Page = Mydoc2.Pages
@@ -475,10 +480,13 @@ SavedocTop:
                         codex = codex + 1
                     End If
 
-                    QjIndex = InStrRev(reviewFiles(0), IO.Path.DirectorySeparatorChar)
-                    Path0 = Strings.Left(reviewFiles(0), QjIndex)
-                    Tmpr = Dir(Path0 & QjName & ".jpg")
-                    If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
+                    Tmpr = ""
+                    If reviewFiles.Length > 0 Then
+                        QjIndex = InStrRev(reviewFiles(0), IO.Path.DirectorySeparatorChar)
+                        Path0 = Strings.Left(reviewFiles(0), QjIndex)
+                        Tmpr = Dir(Path0 & QjName & ".jpg")
+                        If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
+                    End If
 
                     If Tmpr <> "" Then
                         imgStamp = New Aspose.Pdf.ImageStamp(Path0 & Tmpr)

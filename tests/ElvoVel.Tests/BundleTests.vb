@@ -121,6 +121,12 @@ Public Class BundleTests
         Assert.That(application(1), Iz.EqualTo("签字页"))
         Assert.That(PageTexts(Path.Combine(bundle, Q & "_ZJRZMZL.pdf")), Iz.EqualTo({"", "身份证复印件"}))
         Assert.That(PageTexts(Path.Combine(bundle, Q & "_JZDB.pdf")), Iz.EqualTo({"J1", ""}))
+        ' Empty 签章, 草图 and 调查审核表 folders give no pages, and the set is still written.
+        For Each folder As String In {"签章", "草图", "调查审核表"}
+            Array.ForEach(Directory.GetFiles(Path.Combine(caseFolder, "乙组-" & folder)), AddressOf File.Delete)
+        Next
+        Assert.That(Run(f, input).Last(), Does.Contain("地籍资料整理合并完毕"))
+        Assert.That(PageTexts(Path.Combine(bundle, Q & "_BDCQJDCB.pdf")).Skip(1), Iz.EqualTo({"宗地基本信息", "界址标示表", "界址说明表", "待替换", "共有宗地面积分摊说明"}))
         ' An unreadable scan stops the run instead of leaving a blank page.
         File.WriteAllText(sub15("签章", Q & ".jpg"), "not an image")
         Assert.Catch(Sub() Run(f, input))
