@@ -338,7 +338,8 @@ Partial Public Class Form1
                     If Dir(surveyFile, FileAttribute.Normal) = "" Then
                         surveyFile = subFolders(n) & "\宗地图、权调表\权籍调查表.xlsx"
                     End If
-                    If Dir(surveyFile, FileAttribute.Normal) <> "" Then
+                    ' An empty 房产信息 leaves the parcel as it is, like a missing one.
+                    If Dir(surveyFile, FileAttribute.Normal) <> "" And items.Length > 0 Then
                         ' Only the first folder returned under 房产信息 supplies the sheet that is
                         ' copied.
                         reportFile = items(0) & "\不动产测量报告书.xls"

@@ -18,6 +18,10 @@ Public Class ExcelTests
             MakeBook(Path.Combine(input, parcel, "房产信息", "F0002", "不动产测量报告书.xls"), "封面", "界址点成果:0,0 F2")
             MakeBook(Path.Combine(input, parcel, "房产信息", "F0001", "不动产测量报告书.xls"), "封面", "界址点成果:0,0 界址点;2,1 " & parcel & "-J1;2,3 12.5")
         Next
+        ' P3's 房产信息 folder is empty, so P3 is left as it was.
+        Dim third As String = Path.Combine(input, "P3", "宗地图、权调表", "权籍调查表.xls")
+        MakeBook(third, "首页", "界址标示表", "宗地图")
+        Directory.CreateDirectory(Path.Combine(input, "P3", "房产信息"))
         Dim form As Form1 = ExcelForm(0)
         For pass As Integer = 1 To 2
             Dim seen As List(Of String) = Run(form, input)
@@ -31,6 +35,7 @@ Public Class ExcelTests
                     Assert.That(SheetNames(Path.Combine(input, parcel, "房产信息", report, "不动产测量报告书.xls")), Iz.EqualTo({"封面"}))
                 Next
             Next
+            Assert.That(SheetNames(third), Iz.EqualTo({"首页", "界址标示表", "宗地图"}))
         Next
         Shut(form)
     End Sub
