@@ -20,7 +20,7 @@ Partial Public Class Form1
     Public Function SearchFile(folder As String, Optional ByVal PdfMerge As Boolean = False) As Object
         Dim QjIndex As Integer
         Dim QjPath As String, QjName As String
-        Dim reviewFiles() As String, legalRepFiles() As String
+        Dim legalRepFiles() As String
         Dim Bh2() As String
         Dim twoBoundaryTables As Boolean
         Dim bh2kb As Integer = 0
@@ -95,12 +95,9 @@ Partial Public Class Form1
 
             ElseIf ChMode2.Checked Then
                 Dim CurBh As String
-                Dim bh2img1() As String, sealFiles() As String, bh2img() As String
+                Dim bh2img1() As String
                 CurBh = ""
                 bh2img1 = System.IO.Directory.GetFiles(DbFolder(3))
-                sealFiles = System.IO.Directory.GetFiles(DbFolder(11))
-                bh2img = System.IO.Directory.GetFiles(DbFolder(12))
-                reviewFiles = System.IO.Directory.GetFiles(DbFolder(13))
                 legalRepFiles = System.IO.Directory.GetFiles(DbFolder(9))
 
                 Dim Bh11() As String
@@ -408,17 +405,13 @@ SavedocTop:
                     ' this parcel, in every output file, uses this width and height.
                     ww = Mydoc.PageInfo.Width
                     hh = Mydoc.PageInfo.Height
-                    ' Path0 is the directory of the first file in DbFolder(11), including its
-                    ' trailing backslash. The image is picked by exact name: QjName.jpg first,
-                    ' then QjName.jpeg. An empty DbFolder(11), (12) or (13) gives no page.
-                    Dim Path0 As String = ""
+                    ' Path0 is DbFolder(11) with its trailing separator. The image is picked by exact
+                    ' name: QjName.jpg first, then QjName.jpeg. An empty DbFolder(11), (12) or (13)
+                    ' gives no page, like one without that form's file.
+                    Dim Path0 As String = DbFolder(11) & IO.Path.DirectorySeparatorChar
                     Dim Tmpr As String = ""
-                    If sealFiles.Length > 0 Then
-                        QjIndex = InStrRev(sealFiles(0), IO.Path.DirectorySeparatorChar)
-                        Path0 = Strings.Left(sealFiles(0), QjIndex)
-                        Tmpr = Dir(Path0 & QjName & ".jpg")
-                        If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
-                    End If
+                    Tmpr = Dir(Path0 & QjName & ".jpg")
+                    If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
                     Dim imgStamp As Object = Nothing
                     If Tmpr <> "" Then
                         imgStamp = New Aspose.Pdf.ImageStamp(Path0 & Tmpr)
@@ -449,12 +442,8 @@ SavedocTop:
                         codex += 1
                     End If
 
-                    Tmpr = ""
-                    If bh2img.Length > 0 Then
-                        QjIndex = InStrRev(bh2img(0), IO.Path.DirectorySeparatorChar)
-                        Path0 = Strings.Left(bh2img(0), QjIndex)
-                        Tmpr = Dir(Path0 & QjName & ".pdf")
-                    End If
+                    Path0 = DbFolder(12) & IO.Path.DirectorySeparatorChar
+                    Tmpr = Dir(Path0 & QjName & ".pdf")
                     If Tmpr <> "" Then
                         Mydoc2 = New Aspose.Pdf.Document(Path0 & Tmpr)
                         Page = Mydoc2.Pages
@@ -480,13 +469,9 @@ SavedocTop:
                         codex = codex + 1
                     End If
 
-                    Tmpr = ""
-                    If reviewFiles.Length > 0 Then
-                        QjIndex = InStrRev(reviewFiles(0), IO.Path.DirectorySeparatorChar)
-                        Path0 = Strings.Left(reviewFiles(0), QjIndex)
-                        Tmpr = Dir(Path0 & QjName & ".jpg")
-                        If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
-                    End If
+                    Path0 = DbFolder(13) & IO.Path.DirectorySeparatorChar
+                    Tmpr = Dir(Path0 & QjName & ".jpg")
+                    If Tmpr = "" Then Tmpr = Dir(Path0 & QjName & ".jpeg")
 
                     If Tmpr <> "" Then
                         imgStamp = New Aspose.Pdf.ImageStamp(Path0 & Tmpr)
